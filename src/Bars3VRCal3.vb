@@ -23,9 +23,6 @@ Partial Public Class Bars3VRCal3
     Dim NvarP() As Integer
 
     Dim Accel0() As Single, Accel1() As Single, Accel2() As Single
-    Dim BarYShear(,) As Single
-    Dim BarZShear(,) As Single
-    Dim BarYMoment(,) As Single, BarZMoment(,) As Single
     Dim Cmatb() As Single, CosXBar(,) As Single, CosZBar(,) As Single
     Dim Disp0() As Single, Disp1() As Single, Disp2() As Single
     Dim DispMax(6) As Single, EForce() As Single, Efb() As Single

@@ -1,0 +1,3 @@
+Public Class Bars3VRCal2
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Bars3VRCalB
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Bars3VRDat1
+
+End Class

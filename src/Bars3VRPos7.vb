@@ -1,0 +1,3 @@
+Public Class Bars3VRPos7
+
+End Class
