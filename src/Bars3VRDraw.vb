@@ -1395,8 +1395,8 @@ Public Class Bars3VRDraw
         ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
             KindRot = 0
             ' Commits the pan previewed in MouseMove.
-            Xmove = Xmove + Xm1 - Xm0
-            Ymove = Ymove + Ym1 - Ym0
+            Xmove = Xmove + Me.Xm1 - Xm0
+            Ymove = Ymove + Me.Ym1 - Ym0
         End If
         gr.Dispose()
 
