@@ -1,11 +1,27 @@
 Public Class Bars3VRCalc
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim Errmsg As String
-        Dim Ierr, Jrr, Mrr As Integer
+        Dim Errmsg As String = "", Ecap As String = ""
 
         Fm = TextBox1.Text
         Fy = TextBox2.Text
+        If Not DataRead(Errmsg, Ecap) Then
+            MsgBox(Errmsg, MsgBoxStyle.OkOnly, Ecap)
+            Exit Sub
+        End If
+
+        Dim Bars3VRCal2 As New Bars3VRCal2
+        Call Bars3VRCal2.Show()
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the data file Fm and its structure file, checks them and runs VCosCalc. On a failure
+    ''' it returns False with the message and its caption; the batch form uses it for each file.
+    ''' </summary>
+    Friend Shared Function DataRead(ByRef Errmsg As String, ByRef Ecap As String) As Boolean
+        Dim Ierr, Jrr, Mrr As Integer
+
         Try
             ' Opening and closing only proves that the file can be opened. Any failure gives the
             ' open error before the read starts.
@@ -13,8 +29,8 @@ Public Class Bars3VRCalc
             sr.Close()
         Catch
             Errmsg = "入力データファイルが開けません！"
-            MsgBox(Errmsg, MsgBoxStyle.OkOnly, "オープンエラー")
-            Exit Sub
+            Ecap = "オープンエラー"
+            Return False
         End Try
         'ファイル入力 Dfile.dat
         Try
@@ -25,8 +41,8 @@ Public Class Bars3VRCalc
         End Try
         If Ierr < 0 Then
             Errmsg = "入力データファイルを読み込めません！"
-            MsgBox(Errmsg, MsgBoxStyle.OkOnly, "ファイルエラー")
-            Exit Sub
+            Ecap = "ファイルエラー"
+            Return False
         End If
 
         '構造データファイル読み込み[2]
@@ -42,8 +58,8 @@ Public Class Bars3VRCalc
         End Try
         If Ierr < 0 Then
             Errmsg = "構造データファイルを読み込めません！"
-            MsgBox(Errmsg, MsgBoxStyle.OkOnly, "ファイルエラー")
-            Exit Sub
+            Ecap = "ファイルエラー"
+            Return False
         End If
         Title = Errmsg
 
@@ -52,8 +68,8 @@ Public Class Bars3VRCalc
         MatErrorCheck(Mrr, Jrr, Ierr)
         If Ierr < 0 Then
             Errmsg = "材料番号" & LTrim(Str(Mrr)) & "の" & Str(Jrr) & "番目の物性値が入力されていません！"
-            MsgBox(Errmsg, MsgBoxStyle.OkOnly, "入力データエラー")
-            Exit Sub
+            Ecap = "入力データエラー"
+            Return False
         End If
 
         ' Dampers are checked only for KindVEqua 1 with at least one damper. Codes 1 and 2 give
@@ -62,13 +78,13 @@ Public Class Bars3VRCalc
             Call DampErrorCheck(Ierr)
             If Ierr = 1 Then
                 Errmsg = "ダンパーの節点番号が要素節点範囲外です！"
-                MsgBox(Errmsg, MsgBoxStyle.OkOnly, "データエラー")
-                Exit Sub
+                Ecap = "データエラー"
+                Return False
             End If
             If Ierr = 2 Then
                 Errmsg = "減衰係数が0以下です!"
-                MsgBox(Errmsg, MsgBoxStyle.OkOnly, "データエラー")
-                Exit Sub
+                Ecap = "データエラー"
+                Return False
             End If
         End If
 
@@ -76,8 +92,8 @@ Public Class Bars3VRCalc
             Call AccDataCheck(Ierr)
             If Ierr = 2 Then
                 Errmsg = "周波数加速度加振が全要素で有り!"
-                MsgBox(Errmsg, MsgBoxStyle.OkOnly, "データエラー")
-                Exit Sub
+                Ecap = "データエラー"
+                Return False
             End If
         End If
 
@@ -85,11 +101,8 @@ Public Class Bars3VRCalc
         Call TmpFileOut()
 
         Call VCosCalc(Ierr)
-
-        Dim Bars3VRCal2 As New Bars3VRCal2
-        Call Bars3VRCal2.Show()
-        Me.Close()
-    End Sub
+        Return True
+    End Function
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Me.Close()
