@@ -67,6 +67,45 @@ Public Module TestHelp
         End Sub
     End Class
 
+    ''' <summary>The open form of the given type that the program showed last.</summary>
+    Public Function Opened(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>
+    ''' 計算 > 振動応答計算の実行 on a sample data file: Bars3VRCalc reads it, Bars3VRCal2 takes the
+    ''' conditions (TimeMax, DTime, NstepF, Nstep or NKmax, NdivCyc, EpsCalc) and runs Bars3VRCal3.
+    ''' Returns the result file and the messages shown.
+    ''' </summary>
+    Public Function RunCalc(ByVal dir As String, ByVal name As String, ByVal ParamArray cond() As String) As String
+        Fm = Path.Combine(dir, name)
+        Using ans As New Answerer()
+            Dim calc As New Bars3VRCalc
+            calc.Show()
+            calc.Button1.PerformClick()
+            Dim cal2 = Opened(Of Bars3VRCal2)()
+            Dim boxes = If(KAnal = 0, {cal2.TextBox1, cal2.TextBox2, cal2.TextBox3, cal2.TextBox4},
+                           {cal2.TextBox5, cal2.TextBox6, cal2.TextBox7})
+            For i As Integer = 0 To cond.Length - 1
+                boxes(i).Text = cond(i)
+            Next
+            cal2.Button1.PerformClick()
+            Messages = ans.Messages
+        End Using
+        Return Fy
+    End Function
+    Public Messages As List(Of String)
+
+    ''' <summary>後処理: opens Bars3VRPost for the job on the data and result files and goes on.</summary>
+    Public Sub Post(ByVal kind As Integer, ByVal dat As String, ByVal rep As String)
+        KindPost = kind
+        Dim f As New Bars3VRPost
+        f.Show()
+        f.TextBox1.Text = dat
+        f.TextBox2.Text = rep
+        f.Button1.PerformClick()
+    End Sub
+
     ''' <summary>The last line of a file that starts with the given text.</summary>
     Public Function LineOf(ByVal file As String, ByVal start As String) As String
         Return IO.File.ReadAllLines(file).Last(Function(l) l.StartsWith(start))
