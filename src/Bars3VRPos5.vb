@@ -24,8 +24,8 @@ Public Class Bars3VRPos5
         If KAnal = 0 Then
             ' nsec counts the stored steps up to and including the target and feeds only the
             ' progress bar. Kstep 40 with Nstep 10 gives 5, so four passed blocks plus the final
-            ' read reach 100.
-            nsec = CInt((Kstep / Nstep) + 1)
+            ' read reach 100; the last step off the Nstep grid (Kstep 100, Nstep 30) gives 5 too.
+            nsec = -Int(-Kstep / Nstep) + 1
             Do
                 Dim datstr() As String
                 datstr = sr.ReadLine.Split(","c)
@@ -121,7 +121,7 @@ Public Class Bars3VRPos5
         sw.WriteLine(avtxt)
 
         If KAnal = 0 Then
-            nsec = CInt((Kstep / Nstep) + 1)
+            nsec = -Int(-Kstep / Nstep) + 1
             Do
                 avtxt = sr.ReadLine
                 datstr = avtxt.Split(","c)

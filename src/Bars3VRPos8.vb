@@ -125,9 +125,10 @@ Public Class Bars3VRPos8
 
         If KAnal = 0 Then
             Cval(0) = "時間"
-            ' For example, TimeMax 10, DTime 0.01 and Nstep 10 give Int(100) + 1 = 101 output
-            ' blocks. The value is used only to scale the progress bar.
-            Nloop = Int(TimeMax / DTime / Nstep) + 1
+            ' For example, TimeMax 10, DTime 0.01 and Nstep 10 give 100 + 1 = 101 output
+            ' blocks. The count is rounded up, with 0.001 against float error, since the last
+            ' step is written even off the Nstep grid. It is used only to scale the progress bar.
+            Nloop = -Int(-TimeMax / DTime / Nstep + 0.001) + 1
         Else
             Cval(0) = "角度"
             Nloop = NdivCyc + 1

@@ -37,6 +37,8 @@ Public Class Bars3VRPost
 
         For i = 1 To ndata
             line = sr1.ReadLine
+            ' Fewer load rows than three end the block early, at the separator line.
+            If line.StartsWith("---") Then Exit For
             CalcRes = CalcRes & Cr & line
         Next i
 
@@ -106,10 +108,10 @@ Public Class Bars3VRPost
             strary = line.Split(",")
             icol = CInt(strary(1))
             ' The 0.001 keeps a quotient such as 999.9996 from truncating to 999. The division by
-            ' icol is not truncated, and assigning it to the Integer rounds to nearest even.
+            ' icol is rounded up, since the last step is written even off the icol grid.
             ' Example: 10 / 0.01 gives 1000, and icol 4 gives Nout 250. With icol 6, 166.67
-            ' becomes 167.
-            Nout = Int(valuei / valuej + 0.001) / icol
+            ' becomes 167, and 1 / 0.01 with icol 30 gives 4.
+            Nout = -Int(-Int(valuei / valuej + 0.001) / icol)
         Else
             line = sr1.ReadLine
             line = sr1.ReadLine
