@@ -176,4 +176,17 @@ Public Class PostTests
         pos7.Close()
     End Sub
 
+    <Fact>
+    Public Sub ExplainButtonOpensTheMouseHelp()
+        Dim r = Rep("1", "0.01", "10", "10")
+        Post(4, Fm, r)
+        Dim pos9 = Opened(Of Bars3VRPos9)()
+        pos9.Button11.PerformClick()
+        Dim help = Opened(Of MouseShift)()
+        Assert.Contains("Shift＋左ボタンでドラッグ", help.Label1.Text)
+        help.Button1.PerformClick()
+        Assert.True(help.IsDisposed)
+        pos9.Close()
+    End Sub
+
 End Class
