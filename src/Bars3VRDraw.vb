@@ -1459,7 +1459,6 @@ Public Class Bars3VRDraw
 
         ' 構造図の印刷
         gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
-        gr.Dispose()
 
     End Sub
 

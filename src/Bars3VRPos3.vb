@@ -956,7 +956,6 @@ Public Class Bars3VRPos3
         ' The print shows the full bitmap in a fixed 600 by 450 box, not the zoomed or panned
         ' screen view.
         gr.DrawImage(PictureBox1.Image, 20, 140, 600, 450)
-        gr.Dispose()
     End Sub
     Private Sub Bars3VRPos3_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If (e.Modifiers And Keys.Shift) = Keys.Shift Then

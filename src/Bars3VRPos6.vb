@@ -874,7 +874,6 @@ Public Class Bars3VRPos6
         g.DrawString(strA, font2, bldr1, 20, 120)
         ' The image is always printed at 600×450, whatever the box size.
         g.DrawImage(PictureBox1.Image, 20, 140, 600, 450)
-        g.Dispose()
     End Sub
 
     Private Sub Bars3VRPos6_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
