@@ -28,8 +28,8 @@ Public Class Bars3VRPost
         Select Case btype
             Case 1
                 ' Line counts after each marker depend on Ntype and must match the file layout.
-                ' This block has 9 lines for Ntype 1 and 12 otherwise. The stress block has 11 or
-                ' 22.
+                ' This block has at most 9 lines for Ntype 1 and 12 otherwise, with three load
+                ' rows. The stress block has 11 or 22.
                 ndata = 2 + 6 + 1
             Case Else
                 ndata = 2 + 9 + 1
