@@ -40,7 +40,9 @@ Public Class CalcTests
     Public Sub BatchRunsEachFileAndReportsTheOneItRefuses()
         Dim dir = Sample()
         Dim one = File.ReadAllLines(RunCalc(dir, "frameVR.dat", "1", "0.01", "10", "10"))
+        Dim oneFR = File.ReadAllLines(RunCalc(dir, "frameFR.dat", "50", "50", "0.001"))
         File.Delete(Path.Combine(dir, "frameVR.rep"))
+        File.Delete(Path.Combine(dir, "frameFR.rep"))
         KindBatch = 1
         Using ans As New Answerer()
             Dim calB As New Bars3VRCalB
@@ -59,7 +61,8 @@ Public Class CalcTests
         End Using
         Dim batch = File.ReadAllLines(Path.Combine(dir, "frameVR.rep"))
         Assert.Equal(one.Where(Function(l) Not l.StartsWith("END")), batch.Where(Function(l) Not l.StartsWith("END")))
-        Assert.Equal("収束判定誤差比率, .001", LineOf(Path.Combine(dir, "frameFR.rep"), "収束判定誤差比率"))
+        Dim batchFR = File.ReadAllLines(Path.Combine(dir, "frameFR.rep"))
+        Assert.Equal(oneFR.Where(Function(l) Not l.StartsWith("END")), batchFR.Where(Function(l) Not l.StartsWith("END")))
     End Sub
 
 End Class
