@@ -104,6 +104,9 @@ Public Class AnalDat6
         If KfileOK > 0 Then
             If InOut = 0 Then
                 Call DfileIn()
+                ' DfileIn clears KfileOK and closes the form when the read fails; the failed file
+                ' is then kept out of the history and the temp file.
+                If KfileOK = 0 Then Exit Sub
 
             Else
                 'データファイルの出力

@@ -26,6 +26,7 @@ Public Class AnalVDat6a
                 Dim SR As New System.IO.StreamReader(Fstruct)
                 SR.Close()
             Catch
+                KfileOK = 0
                 VB.MsgBox("指定されたデータファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
                 Me.Close()
             End Try
@@ -43,6 +44,7 @@ Public Class AnalVDat6a
             If KP < 0 Then
                 Call VB.MsgBox("構造データファイルを読み込めません！", MsgBoxStyle.OKOnly, "ファイルエラー")
                 Me.Close()
+                Exit Sub
             End If
             ' The history changes only when the path differs from UFileA(1).
             If Fstruct <> UFileA(1) Then

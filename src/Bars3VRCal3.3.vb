@@ -92,8 +92,9 @@ Partial Public Class Bars3VRCal3
                             End If
                         Next
                         ' The cross terms between the two ends are subtracted, giving the block
-                        ' pattern [C, -C; -C, C] of a two-node damper.
-                        For k = idim To 3
+                        ' pattern [C, -C; -C, C] of a two-node damper. All nine pairs are taken,
+                        ' because each far-near pair is an entry of its own.
+                        For k = 1 To 3
                             j = NEm(k)
                             If j > 0 Then
                                 eT = eN * CosD(k)

@@ -535,7 +535,9 @@ NextI:
 		d = "残り " & dd
 		
 		daisu.Clear(System.Drawing.Color.White)
-		daisu.DrawString(d, New System.Drawing.Font("ＭＳ ゴシック", 9!), System.Drawing.Brushes.Black, 1!, 1!)
+		Using dfont As New System.Drawing.Font("ＭＳ ゴシック", 9!)
+			daisu.DrawString(d, dfont, System.Drawing.Brushes.Black, 1!, 1!)
+		End Using
 		daisu.Dispose()
 	End Sub
 	Private Sub ResFile1U()

@@ -255,11 +255,11 @@ Partial Public Class Bars3VRCal3
             kind = 0
             nb = 0
             ' Without a point, nb ends as the count of trailing zeros plus one: "1200" gives nb =
-            ' 3.
+            ' 3. The count stops at the first digit, so "0" gives nb = 1.
             Do
                 nb = nb + 1
                 zbb = zbf.Substring(nall - nb, 1)
-            Loop While zbb = "0"
+            Loop While zbb = "0" And nb < nall
         End If
     End Sub
 
@@ -341,6 +341,9 @@ Partial Public Class Bars3VRCal3
         sec1 = sec1 & sec2
         g.Clear(Color.White)
         g.DrawString(sec1, myFont, myBrush, 1, 1)
+        ' The message is drawn once, so the font and brush are released at once.
+        myFont.Dispose()
+        myBrush.Dispose()
         Application.DoEvents()
         Dim k As Integer
         Dim i, j, j1, j2, m, m1, m2, m3, mc, n, n1, n2, n3 As Integer
@@ -403,6 +406,9 @@ Partial Public Class Bars3VRCal3
         sec1 = sec1 & sec2
         g.Clear(Color.White)
         g.DrawString(sec1, myFont, myBrush, 1, 1)
+        ' The message is drawn once, so the font and brush are released at once.
+        myFont.Dispose()
+        myBrush.Dispose()
         Application.DoEvents()
         Dim m, m1, m2, ih, j, n, j1 As Integer
         Dim c As Double

@@ -812,6 +812,8 @@ Partial Public Class Bars3VRCal3
             Kfinish = 1
         End If
 
+        gFont.Dispose()
+        gBrush.Dispose()
         gim.Dispose()
         Me.Close()
     End Sub

@@ -473,7 +473,9 @@ Public Class Bars3VRCal3a
         TimConv(Tim, Treq)
         Msg = "残り " & Tim
         gr.Clear(Color.White)
-        gr.DrawString(Msg, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Using Fnt As New Font("ＭＳ ゴシック", 9)
+            gr.DrawString(Msg, Fnt, Brushes.Black, 1, 1)
+        End Using
         gr.Dispose()
     End Sub
 
@@ -665,5 +667,6 @@ Public Class Bars3VRCal3a
             End If
             Close()
         End If
+        gr.Dispose()
     End Sub
 End Class

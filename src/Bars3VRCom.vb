@@ -218,13 +218,11 @@ Module Bars3VRCom
         'DispRatio	10の整数指数乗　ただし、1～10の間の数値
         Dim k As Integer
         Dim lx As Single
-        ' lx is the scale that makes the largest displacement 5% of the model size. The input
-        ' ratio must be above zero: at zero lx is infinite and the divide-by-ten loop below never
-        ' ends.
+        ' lx is the scale that makes the largest displacement 5% of the model size.
         lx = 0.05F / ratio
         ' A scale below 1 is never used; small models with large displacements are drawn at true
-        ' size.
-        If lx < 1 Then
+        ' size, and so are zero displacements, whose scale would be infinite.
+        If lx < 1 Or ratio = 0 Then
             ratio = 1
             Exit Sub
         End If
@@ -416,63 +414,64 @@ lp1:
         Dim ch As String()
         Dim kx As Integer
         kh = 0
-        ' The marker line must be present. At end of file ReadLine returns Nothing, which never
-        ' matches the marker, and Split on Nothing throws.
-        Dim sr As New IO.StreamReader(fxx)
-        Dim ln As String
-        ' A negative kstepx reads only the parameter block: four values for time response, or
-        ' three for the periodic case. Any other value scans the step markers instead.
-        If kstepx < 0 Then
-            Do
-                ln = sr.ReadLine
-            Loop While ln <> "＜パラメーター条件＞"
-            kh = 1
-            If KAnal = 0 Then
-                ch = sr.ReadLine.Split(","c)
-                TimeMax = CSng(ch(1))
-                ch = sr.ReadLine.Split(","c)
-                DTime = CSng(ch(1))
-                ch = sr.ReadLine.Split(","c)
-                NstepF = CInt(ch(1))
-                ch = sr.ReadLine.Split(","c)
-                Nstep = CInt(ch(1))
-            Else
-                ch = sr.ReadLine.Split(","c)
-                NKmax = CInt(ch(1))
-                ch = sr.ReadLine.Split(","c)
-                NdivCyc = CInt(ch(1))
-                ch = sr.ReadLine.Split(","c)
-                EpsCalc = CSng(ch(1))
-            End If
-        Else
-            ' The step markers are read in file order. TimeNew, and AngleN in the periodic case,
-            ' hold the values from the matching step when the loop exits.
-            If KAnal = 0 Then
+        ' Without the marker line the read stops at end of file with kh still 0. The reader is
+        ' closed on every exit, including a read that throws.
+        Using sr As New IO.StreamReader(fxx)
+            Dim ln As String
+            ' A negative kstepx reads only the parameter block: four values for time response, or
+            ' three for the periodic case. Any other value scans the step markers instead.
+            If kstepx < 0 Then
                 Do
-                    ch = sr.ReadLine.Split(","c)
-                    If ch(0) = "＜時間メッシュ番号、時間＞" Then
-                        cyc = CInt(ch(1))
-                        TimeNew = CSng(ch(2))
-                        If cyc = kstepx Then Exit Do
-                    End If
-                Loop
-                ' kh becomes 1 only after the wanted block or step is found; if a read throws, kh
-                ' stays 0.
+                    ln = sr.ReadLine
+                Loop Until ln = "＜パラメーター条件＞" Or ln Is Nothing
+                If ln Is Nothing Then Exit Sub
                 kh = 1
+                If KAnal = 0 Then
+                    ch = sr.ReadLine.Split(","c)
+                    TimeMax = CSng(ch(1))
+                    ch = sr.ReadLine.Split(","c)
+                    DTime = CSng(ch(1))
+                    ch = sr.ReadLine.Split(","c)
+                    NstepF = CInt(ch(1))
+                    ch = sr.ReadLine.Split(","c)
+                    Nstep = CInt(ch(1))
+                Else
+                    ch = sr.ReadLine.Split(","c)
+                    NKmax = CInt(ch(1))
+                    ch = sr.ReadLine.Split(","c)
+                    NdivCyc = CInt(ch(1))
+                    ch = sr.ReadLine.Split(","c)
+                    EpsCalc = CSng(ch(1))
+                End If
             Else
-                Do
-                    ch = sr.ReadLine.Split(","c)
-                    If ch(0) = "＜周期内メッシュ番号、角度、周期内時間＞" Then
-                        cyc = CInt(ch(1))
-                        AngleN = CSng(ch(2))
-                        TimeNew = CSng(ch(3))
-                        If cyc = kstepx Then Exit Do
-                    End If
-                Loop
-                kh = 1
+                ' The step markers are read in file order. TimeNew, and AngleN in the periodic case,
+                ' hold the values from the matching step when the loop exits.
+                If KAnal = 0 Then
+                    Do
+                        ch = sr.ReadLine.Split(","c)
+                        If ch(0) = "＜時間メッシュ番号、時間＞" Then
+                            cyc = CInt(ch(1))
+                            TimeNew = CSng(ch(2))
+                            If cyc = kstepx Then Exit Do
+                        End If
+                    Loop
+                    ' kh becomes 1 only after the wanted block or step is found; if a read throws, kh
+                    ' stays 0.
+                    kh = 1
+                Else
+                    Do
+                        ch = sr.ReadLine.Split(","c)
+                        If ch(0) = "＜周期内メッシュ番号、角度、周期内時間＞" Then
+                            cyc = CInt(ch(1))
+                            AngleN = CSng(ch(2))
+                            TimeNew = CSng(ch(3))
+                            If cyc = kstepx Then Exit Do
+                        End If
+                    Loop
+                    kh = 1
+                End If
             End If
-        End If
-        sr.Close()
+        End Using
     End Sub
     '--------------------------------------------------------------------------------
 
@@ -1227,8 +1226,7 @@ lp1:
         AxisCheck(KE1, KE2, rlenx, Xdata, Ydata, Zdata)
         dispx = DispMax(KE1, KE2, tfdb)
         ' ratio is the displacement-to-span ratio that AdjustRatio turns into a scale. Example:
-        ' span 10, largest displacement 0.002, scale 250. Zero displacement yields a zero ratio,
-        ' which AdjustRatio cannot take.
+        ' span 10, largest displacement 0.002, scale 250. Zero displacement gives scale 1.
         ratio = dispx / rlenx
         AdjustRatio(ratio)
     End Sub
@@ -1275,7 +1273,7 @@ lp1:
         dx3 = dx * dx + de * de
         If dx3 > dx2 Then dx2 = dx3
         dx2 = CSng(0.0001 * Math.Sqrt(dx2))
-        Call CrosPoint(dx3, d1, k, rb, zb, rbc, zbc)
+        Call CrosPoint(dx3, d1, dx2, rb, zb, rbc, zbc)
         ' dx3 now holds the crossing fraction along element k1 and d1 the fraction along k2, both
         ' between 0 and 1. A negative dx3 means the projected segments do not cross, and ic stays
         ' -1.
@@ -1512,10 +1510,10 @@ lp1:
     Public Sub FileName(ByVal fxx As String, ByRef fxb As String)
         'fxxからfxbを求める
         Dim n As Integer
-        ' The name is cut at the first dot anywhere in the path. Example: "C:\work.v2\m.dat"
-        ' becomes "C:\work".
-        n = InStr(fxx, ".")
-        If n > 0 Then
+        ' The name is cut at the last dot of its file part. Example: "C:\work.v2\m.dat" becomes
+        ' "C:\work.v2\m".
+        n = InStrRev(fxx, ".")
+        If n > InStrRev(fxx, "\") And n > InStrRev(fxx, "/") Then
             fxb = Left(fxx, n - 1)
         Else
             fxb = fxx
@@ -1797,10 +1795,13 @@ lp1:
         'Iy  1次モード周波数
         'Iz  1～Iyの間の最終ステップまでの整数（時間調査でスキャンし以降時間調査はなし）
         Dim i As Integer
-        ' The marker must exist, as in CfileInputU. After this routine the reader is just past the
-        ' stress block: Npoint displacement lines, 2·Nelem velocity lines and Npoint stress lines.
+        Dim ln As String
+        ' After this routine the reader is just past the stress block: Npoint displacement lines,
+        ' 2·Nelem velocity lines and Npoint stress lines. Without the marker it stops at end of
+        ' file, and the caller's next read fails.
         Do
-        Loop While sr.ReadLine <> "＜変位データ＞"
+            ln = sr.ReadLine
+        Loop Until ln = "＜変位データ＞" Or ln Is Nothing
         sr.ReadLine()                                    '"No., mode No., step No.,Time(sec),VIBRES1,VIBRES2"
 
         For i = 1 To Npoint
@@ -2232,8 +2233,8 @@ lp1:
         ' Slot 0 must hold the new file name before this call. The list is written to disk at the
         ' end.
         j = 0
-        For i = 2 To 6
-            ' A name found in slots 2–6 moves to slot 1: slots 0…i-1 shift down one, and slot i is
+        For i = 1 To 6
+            ' A name found in slots 1–6 moves to slot 1: slots 0…i-1 shift down one, and slot i is
             ' overwritten. Example: [A,B,C] with B in slot 0 gives [B,A,C].
             If UFileA(i) = UFileA(0) Then
                 Dim k As Integer
@@ -2257,7 +2258,7 @@ lp1:
     Public Sub UFileAddB()
         Dim i, j As Integer
         j = 0
-        For i = 2 To 6
+        For i = 1 To 6
             If UFileB(i) = UFileB(0) Then
                 Dim k As Integer
                 For k = i - 1 To 0 Step -1

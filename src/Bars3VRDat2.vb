@@ -26,8 +26,8 @@ Public Class Bars3VRDat2
     ''' </summary>
     Dim Inum, Jnum As Integer
     ''' <summary>
-    ''' Set by any key or mouse-up in the grid; Button1 writes the grid back to the arrays only when
-    ''' this is nonzero.
+    ''' Set by any key or mouse-up in the grid and by the paste and undo buttons; Button1 writes the
+    ''' grid back to the arrays only when this is nonzero.
     ''' </summary>
     Dim Kchange As Integer
     ''' <summary>
@@ -429,6 +429,9 @@ Public Class Bars3VRDat2
                 J = 6
             Case 3
                 PvibDatStore()
+                ' A table with no direction flag yet steps KStage back for the Next button; the
+                ' paste itself stays on this table.
+                KStage = KStageP
                 I = NPvib - 1
                 J = Ndim + 1
             Case 4
@@ -784,9 +787,14 @@ Public Class Bars3VRDat2
     End Sub
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         PasteTreat()
+        ' As with Ctrl+V, the pasted table is stored again when Next is pressed.
+        Bars3VRCom.KdataChange = 1
+        Kchange = 1
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         CancelTreat()
+        Bars3VRCom.KdataChange = 1
+        Kchange = 1
     End Sub
 
 End Class

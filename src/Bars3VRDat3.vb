@@ -157,6 +157,7 @@ Public Class Bars3VRDat3
         If Bars3VRCom.Fstruct = "" Then       '構造データが読み込まれているか
             MsgBox("構造デ－タファイルが読み込まれていません。", vbOKOnly, "操作エラー")
             Me.Close()       ' MAT constant 解除
+            Exit Sub
         End If
 
         Bars3VRCom.Kboundfree = 0

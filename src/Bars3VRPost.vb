@@ -90,127 +90,127 @@ Public Class Bars3VRPost
         ' Every maximum is scaled by 1e-6 before RoundPrep derives the digit counts for its group.
         ratio = 1.0E-06 '小数点第1位以下を丸める
         line = ""
-        Dim sr1 As New StreamReader(Fy)
-        Do
-            line = sr1.ReadLine
-        Loop Until line = "＜パラメーター条件＞"
-        ' For KAnal 0, the set count is derived from two values and a divisor. Otherwise the
-        ' second line after the marker holds it directly.
-        If KAnal = 0 Then
-            line = sr1.ReadLine
-            strary = line.Split(",")
-            valuei = CSng(strary(1))
-            line = sr1.ReadLine
-            strary = line.Split(",")
+        Using sr1 As New StreamReader(Fy)
+            Do
+                line = sr1.ReadLine
+            Loop Until line = "＜パラメーター条件＞"
+            ' For KAnal 0, the set count is derived from two values and a divisor. Otherwise the
+            ' second line after the marker holds it directly.
+            If KAnal = 0 Then
+                line = sr1.ReadLine
+                strary = line.Split(",")
+                valuei = CSng(strary(1))
+                line = sr1.ReadLine
+                strary = line.Split(",")
+                valuej = CSng(strary(1))
+                line = sr1.ReadLine
+                line = sr1.ReadLine
+                strary = line.Split(",")
+                icol = CInt(strary(1))
+                ' The 0.001 keeps a quotient such as 999.9996 from truncating to 999. The division by
+                ' icol is rounded up, since the last step is written even off the icol grid.
+                ' Example: 10 / 0.01 gives 1000, and icol 4 gives Nout 250. With icol 6, 166.67
+                ' becomes 167, and 1 / 0.01 with icol 30 gives 4.
+                Nout = -Int(-Int(valuei / valuej + 0.001) / icol)
+            Else
+                line = sr1.ReadLine
+                line = sr1.ReadLine
+                strary = line.Split(",")
+                Nout = CInt(strary(1))
+
+            End If
+            '変位
+            valmax(1) = 0.0
+            valmax(2) = 0.0
+            ' This scans to the row labelled 全δ, whose second field becomes the index 1 maximum.
+            Do
+                line = sr1.ReadLine
+                strary = line.Split(",")
+            Loop Until strary(0) = "全δ"
             valuej = CSng(strary(1))
-            line = sr1.ReadLine
-            line = sr1.ReadLine
-            strary = line.Split(",")
-            icol = CInt(strary(1))
-            ' The 0.001 keeps a quotient such as 999.9996 from truncating to 999. The division by
-            ' icol is rounded up, since the last step is written even off the icol grid.
-            ' Example: 10 / 0.01 gives 1000, and icol 4 gives Nout 250. With icol 6, 166.67
-            ' becomes 167, and 1 / 0.01 with icol 30 gives 4.
-            Nout = -Int(-Int(valuei / valuej + 0.001) / icol)
-        Else
-            line = sr1.ReadLine
-            line = sr1.ReadLine
-            strary = line.Split(",")
-            Nout = CInt(strary(1))
-
-        End If
-        '変位
-        valmax(1) = 0.0
-        valmax(2) = 0.0
-        ' This scans to the row labelled 全δ, whose second field becomes the index 1 maximum.
-        Do
-            line = sr1.ReadLine
-            strary = line.Split(",")
-        Loop Until strary(0) = "全δ"
-        valuej = CSng(strary(1))
-        valmax(1) = valuej
-        ' Only for Ntype above 1, three rows are skipped and the largest absolute value of the
-        ' next three becomes index 2.
-        If Ntype > 1 Then
-            'Ｆvx,Fvy,Fvz
-            For icol = 1 To 3
-                line = sr1.ReadLine
-            Next icol
-            For icol = 1 To 3
-                line = sr1.ReadLine
-                strary = line.Split(",")
-                valuej = CSng(strary(1))
-                absval = Math.Abs(valuej)
-                If absval > valmax(2) Then
-                    valmax(2) = absval
-                End If
-            Next icol
-        End If
-
-        '応力等
-        Do
-            line = sr1.ReadLine
-        Loop Until line = "注）正負の最大、最小。"
-        line = sr1.ReadLine
-        valmax(3) = 0.0
-        valmax(4) = 0.0
-        valmax(5) = 0.0
-        ' Nine rows for Ntype 1. Rows 1, 2 and 9 feed index 3 and rows 3-8 feed index 4, the same
-        ' split ResFileMakeU uses.
-        If Ntype < 2 Then
-            For icol = 1 To 9
-                line = sr1.ReadLine
-                strary = line.Split(",")
-                valuej = CSng(strary(1))
-                absval = Math.Abs(valuej)
-                If icol <= 2 Or icol = 9 Then
-                    If absval > valmax(3) Then
-                        valmax(3) = absval
+            valmax(1) = valuej
+            ' Only for Ntype above 1, three rows are skipped and the largest absolute value of the
+            ' next three becomes index 2.
+            If Ntype > 1 Then
+                'Ｆvx,Fvy,Fvz
+                For icol = 1 To 3
+                    line = sr1.ReadLine
+                Next icol
+                For icol = 1 To 3
+                    line = sr1.ReadLine
+                    strary = line.Split(",")
+                    valuej = CSng(strary(1))
+                    absval = Math.Abs(valuej)
+                    If absval > valmax(2) Then
+                        valmax(2) = absval
                     End If
-                Else
-                    If absval > valmax(4) Then
-                        valmax(4) = absval
+                Next icol
+            End If
+
+            '応力等
+            Do
+                line = sr1.ReadLine
+            Loop Until line = "注）正負の最大、最小。"
+            line = sr1.ReadLine
+            valmax(3) = 0.0
+            valmax(4) = 0.0
+            valmax(5) = 0.0
+            ' Nine rows for Ntype 1. Rows 1, 2 and 9 feed index 3 and rows 3-8 feed index 4, the same
+            ' split ResFileMakeU uses.
+            If Ntype < 2 Then
+                For icol = 1 To 9
+                    line = sr1.ReadLine
+                    strary = line.Split(",")
+                    valuej = CSng(strary(1))
+                    absval = Math.Abs(valuej)
+                    If icol <= 2 Or icol = 9 Then
+                        If absval > valmax(3) Then
+                            valmax(3) = absval
+                        End If
+                    Else
+                        If absval > valmax(4) Then
+                            valmax(4) = absval
+                        End If
                     End If
-                End If
-            Next icol
-            ' For Ntype 1, index 2 is skipped and index 5 is never filled, so both stay 0 in Nketa
-            ' and Naft and are passed to RoundTreat that way.
-            For icol = 1 To 4
-                If icol <> 2 Then
+                Next icol
+                ' For Ntype 1, index 2 is skipped and index 5 is never filled, so both stay 0 in Nketa
+                ' and Naft and are passed to RoundTreat that way.
+                For icol = 1 To 4
+                    If icol <> 2 Then
+                        valuei = valmax(icol) * ratio
+                        RoundPrep(Nketa(icol), Naft(icol), valuei)
+                    End If
+                Next icol
+            Else
+                ' These row groups must match ResFileMakeU. Rows 1-2 and 15-20 feed index 3, rows 3-8
+                ' feed index 4, and rows 9-14 feed index 5. Changing one side alone applies digits
+                ' sized for another group.
+                For icol = 1 To 20
+                    line = sr1.ReadLine
+                    strary = line.Split(",")
+                    valuej = CSng(strary(1))
+                    absval = Math.Abs(valuej)
+                    If icol <= 2 Or icol >= 15 Then
+                        If absval > valmax(3) Then
+                            valmax(3) = absval
+                        End If
+                    ElseIf icol >= 3 And icol <= 8 Then
+                        If absval > valmax(4) Then
+                            valmax(4) = absval
+                        End If
+                    Else
+                        If absval > valmax(5) Then
+                            valmax(5) = absval
+                        End If
+                    End If
+                Next icol
+                For icol = 1 To 5
                     valuei = valmax(icol) * ratio
                     RoundPrep(Nketa(icol), Naft(icol), valuei)
-                End If
-            Next icol
-        Else
-            ' These row groups must match ResFileMakeU. Rows 1-2 and 15-20 feed index 3, rows 3-8
-            ' feed index 4, and rows 9-14 feed index 5. Changing one side alone applies digits
-            ' sized for another group.
-            For icol = 1 To 20
-                line = sr1.ReadLine
-                strary = line.Split(",")
-                valuej = CSng(strary(1))
-                absval = Math.Abs(valuej)
-                If icol <= 2 Or icol >= 15 Then
-                    If absval > valmax(3) Then
-                        valmax(3) = absval
-                    End If
-                ElseIf icol >= 3 And icol <= 8 Then
-                    If absval > valmax(4) Then
-                        valmax(4) = absval
-                    End If
-                Else
-                    If absval > valmax(5) Then
-                        valmax(5) = absval
-                    End If
-                End If
-            Next icol
-            For icol = 1 To 5
-                valuei = valmax(icol) * ratio
-                RoundPrep(Nketa(icol), Naft(icol), valuei)
-            Next icol
-        End If
+                Next icol
+            End If
 
-        sr1.Close()
+        End Using
 
         ' Only the FileOk handler sets KfileOK, so a cancelled dialog leaves it 0 and nothing is
         ' written.
@@ -250,311 +250,309 @@ Public Class Bars3VRPost
         Dim line As String = ""
         Dim icol, i, N, i1, i2, i3 As Integer
         Dim itemp As Single
-        Dim sr2 As New StreamReader(fyy)
         Dim strary() As String
-        Dim sw2 As New StreamWriter(fxx)
-        Do
-            line = sr2.ReadLine
-            sw2.WriteLine(line)
-        Loop Until line = "＜振動外力データ＞"
-        ' Nout+1 sets are copied. Only the sets after the first start with two extra lines.
-        For N = 0 To Nout
-            If N > 0 Then
+        Using sr2 As New StreamReader(fyy), sw2 As New StreamWriter(fxx)
+            Do
+                line = sr2.ReadLine
+                sw2.WriteLine(line)
+            Loop Until line = "＜振動外力データ＞"
+            ' Nout+1 sets are copied. Only the sets after the first start with two extra lines.
+            For N = 0 To Nout
+                If N > 0 Then
+                    For i = 1 To 2
+                        line = sr2.ReadLine
+                        sw2.WriteLine(line)
+                    Next i
+                End If
+                line = sr2.ReadLine
+                sw2.WriteLine(line)
+                ' The exact text "  なし", leading spaces included, means the set has no force rows.
+                ' Force values are rounded only when KAnal is 1. Otherwise they are just reformatted
+                ' by Str.
+                If line <> "  なし" Then
+                    For i = 1 To NPvib
+                        line = sr2.ReadLine
+                        strary = line.Split(",")
+                        itemp = CSng(strary(0))
+                        icol = CInt(strary(1))
+                        ' The first field goes through CSng and Str, so it is rewritten in Str's
+                        ' format, with a leading space for non-negative values, rather than copied.
+                        line = Str(itemp) + ",  " & Str(icol)
+                        For i1 = 1 To Ndim
+                            itemp = CSng(strary(i1 + 1))
+                            If KAnal = 1 Then
+                                If i1 <= 3 Then
+                                    RoundTreat(kind(4), nx(4), itemp)
+                                Else
+                                    RoundTreat(kind(5), nx(5), itemp)
+                                End If
+                            End If
+                            line = line & ",  " & Str(itemp)
+                        Next i1
+                        sw2.WriteLine(line)
+                    Next i
+                End If
                 For i = 1 To 2
                     line = sr2.ReadLine
                     sw2.WriteLine(line)
                 Next i
-            End If
-            line = sr2.ReadLine
-            sw2.WriteLine(line)
-            ' The exact text "  なし", leading spaces included, means the set has no force rows.
-            ' Force values are rounded only when KAnal is 1. Otherwise they are just reformatted
-            ' by Str.
-            If line <> "  なし" Then
-                For i = 1 To NPvib
+                '
+                'セットごとの節点ループ
+                '
+                For i1 = 1 To Npoint
                     line = sr2.ReadLine
                     strary = line.Split(",")
                     itemp = CSng(strary(0))
                     icol = CInt(strary(1))
-                    ' The first field goes through CSng and Str, so it is rewritten in Str's
-                    ' format, with a leading space for non-negative values, rather than copied.
                     line = Str(itemp) + ",  " & Str(icol)
-                    For i1 = 1 To Ndim
-                        itemp = CSng(strary(i1 + 1))
-                        If KAnal = 1 Then
-                            If i1 <= 3 Then
-                                RoundTreat(kind(4), nx(4), itemp)
-                            Else
-                                RoundTreat(kind(5), nx(5), itemp)
-                            End If
+                    ' For Ntype 3 the column count per node comes from NvarPD. Button1_Click fills it
+                    ' through NvarPDSet only for Ntype 3, so this must run after that setup.
+                    If Ntype < 3 Then
+                        i2 = Ndim
+                    Else
+                        i2 = NvarPD(i1)
+                    End If
+                    For i3 = 1 To i2
+                        itemp = CSng(strary(i3 + 1))
+                        If i3 <= 3 Then
+                            RoundTreat(kind(1), nx(1), itemp)
+                        Else
+                            RoundTreat(kind(2), nx(2), itemp)
                         End If
                         line = line & ",  " & Str(itemp)
-                    Next i1
+                    Next i3
+                    sw2.WriteLine(line)
+                Next i1
+                For i = 1 To 3
+                    line = sr2.ReadLine
+                    sw2.WriteLine(line)
+                Next i
+                '
+                'セットごとの部材ループ
+                '
+                For i1 = 1 To Nelem
+                    ' There are two rows per element. Column 3 uses index 3, and columns 4-6 use index
+                    ' 4. Ntype 1 adds one index 3 value in column 7. Other types use index 5 for
+                    ' columns 7-9 and index 3 for columns 10-15.
+                    For i2 = 1 To 2
+                        line = sr2.ReadLine
+                        strary = line.Split(",")
+                        itemp = CSng(strary(0))
+                        icol = CInt(strary(1))
+                        line = Str(itemp) + ",  " & Str(icol)
+                        icol = CInt(strary(2))
+                        line = line & ",  " & Str(icol)
+                        itemp = CSng(strary(3))
+                        RoundTreat(kind(3), nx(3), itemp)
+                        line = line & ",  " & Str(itemp)
+
+                        '軸方向応力度
+                        For i3 = 1 To 3
+                            itemp = CSng(strary(i3 + 3))
+                            RoundTreat(kind(4), nx(4), itemp)
+                            line = line & ",  " & Str(itemp)
+                        Next i3
+                        If Ntype = 1 Then
+                            itemp = CSng(strary(7))
+                            RoundTreat(kind(3), nx(3), itemp)
+                            line = line & ",  " & Str(itemp)
+                        Else
+
+                            '曲げモーメント()
+                            ' My(i)
+                            For i3 = 1 To 3
+                                itemp = CSng(strary(i3 + 6))
+                                RoundTreat(kind(5), nx(5), itemp)
+                                line = line & ",  " & Str(itemp)
+                            Next i3
+                            ' Mz(i) 
+                            For i3 = 1 To 6
+                                itemp = CSng(strary(i3 + 9))
+                                RoundTreat(kind(3), nx(3), itemp)
+                                line = line & ",  " & Str(itemp)
+                            Next i3
+                        End If
+                        sw2.WriteLine(line)
+                    Next i2
+                Next i1
+
+                For i = 1 To 3
+                    line = sr2.ReadLine
+                    sw2.WriteLine(line)
+                Next i
+
+                '
+                '節点ごとの自由度ループ
+                '
+                For i1 = 1 To Npoint
+                    line = sr2.ReadLine
+                    strary = line.Split(",")
+                    itemp = CSng(strary(0))
+                    icol = CInt(strary(1))
+                    line = Str(itemp) + ",  " & Str(icol)
+                    If Ntype < 3 Then
+                        i2 = Ndim
+                    Else
+                        i2 = NvarPD(i1)
+                    End If
+                    For i3 = 1 To i2
+                        itemp = CSng(strary(i3 + 1))
+                        If i3 <= 3 Then
+                            RoundTreat(kind(4), nx(4), itemp)
+                        Else
+                            RoundTreat(kind(5), nx(5), itemp)
+                        End If
+                        line = line & ",  " & Str(itemp)
+                    Next i3
+                    sw2.WriteLine(line)
+                Next i1
+                For i = 1 To 3
+                    line = sr2.ReadLine
+                    sw2.WriteLine(line)
+                Next i
+
+                '境界条件データ
+                '
+                If Ntype = 1 Then
+                    i2 = 3
+                Else
+                    i2 = 6
+                End If
+                For i1 = 1 To Nbound
+                    line = sr2.ReadLine
+                    strary = line.Split(",")
+                    itemp = CSng(strary(0))
+                    icol = CInt(strary(1))
+                    line = Str(itemp) + ",  " & Str(icol)
+                    For i3 = 1 To i2
+                        itemp = CSng(strary(i3 + 1))
+                        If i3 <= 3 Then
+                            RoundTreat(kind(4), nx(4), itemp)
+                        Else
+                            RoundTreat(kind(5), nx(5), itemp)
+                        End If
+                        line = line & ",  " & Str(itemp)
+                    Next i3
+                    sw2.WriteLine(line)
+                Next i1
+                line = sr2.ReadLine
+                sw2.WriteLine(line)
+            Next N
+            '
+            '有効振動外力データ(KAnal=1)
+            '
+            If KAnal = 1 Then
+                For i = 1 To 3
+                    line = sr2.ReadLine
                     sw2.WriteLine(line)
                 Next i
             End If
-            For i = 1 To 2
-                line = sr2.ReadLine
-                sw2.WriteLine(line)
-            Next i
+
             '
-            'セットごとの節点ループ
+            '変位(KAnal=1 or 0)
             '
-            For i1 = 1 To Npoint
-                line = sr2.ReadLine
-                strary = line.Split(",")
-                itemp = CSng(strary(0))
-                icol = CInt(strary(1))
-                line = Str(itemp) + ",  " & Str(icol)
-                ' For Ntype 3 the column count per node comes from NvarPD. Button1_Click fills it
-                ' through NvarPDSet only for Ntype 3, so this must run after that setup.
-                If Ntype < 3 Then
-                    i2 = Ndim
-                Else
-                    i2 = NvarPD(i1)
-                End If
-                For i3 = 1 To i2
-                    itemp = CSng(strary(i3 + 1))
-                    If i3 <= 3 Then
-                        RoundTreat(kind(1), nx(1), itemp)
-                    Else
-                        RoundTreat(kind(2), nx(2), itemp)
-                    End If
-                    line = line & ",  " & Str(itemp)
-                Next i3
-                sw2.WriteLine(line)
-            Next i1
             For i = 1 To 3
                 line = sr2.ReadLine
                 sw2.WriteLine(line)
             Next i
-            '
-            'セットごとの部材ループ
-            '
-            For i1 = 1 To Nelem
-                ' There are two rows per element. Column 3 uses index 3, and columns 4-6 use index
-                ' 4. Ntype 1 adds one index 3 value in column 7. Other types use index 5 for
-                ' columns 7-9 and index 3 for columns 10-15.
-                For i2 = 1 To 2
-                    line = sr2.ReadLine
-                    strary = line.Split(",")
-                    itemp = CSng(strary(0))
-                    icol = CInt(strary(1))
-                    line = Str(itemp) + ",  " & Str(icol)
-                    icol = CInt(strary(2))
-                    line = line & ",  " & Str(icol)
-                    itemp = CSng(strary(3))
-                    RoundTreat(kind(3), nx(3), itemp)
-                    line = line & ",  " & Str(itemp)
-
-                    '軸方向応力度
-                    For i3 = 1 To 3
-                        itemp = CSng(strary(i3 + 3))
-                        RoundTreat(kind(4), nx(4), itemp)
-                        line = line & ",  " & Str(itemp)
-                    Next i3
-                    If Ntype = 1 Then
-                        itemp = CSng(strary(7))
-                        RoundTreat(kind(3), nx(3), itemp)
-                        line = line & ",  " & Str(itemp)
-                    Else
-
-                        '曲げモーメント()
-                        ' My(i)
-                        For i3 = 1 To 3
-                            itemp = CSng(strary(i3 + 6))
-                            RoundTreat(kind(5), nx(5), itemp)
-                            line = line & ",  " & Str(itemp)
-                        Next i3
-                        ' Mz(i) 
-                        For i3 = 1 To 6
-                            itemp = CSng(strary(i3 + 9))
-                            RoundTreat(kind(3), nx(3), itemp)
-                            line = line & ",  " & Str(itemp)
-                        Next i3
-                    End If
-                    sw2.WriteLine(line)
-                Next i2
-            Next i1
-
-            For i = 1 To 3
-                line = sr2.ReadLine
-                sw2.WriteLine(line)
-            Next i
-
-            '
-            '節点ごとの自由度ループ
-            '
-            For i1 = 1 To Npoint
-                line = sr2.ReadLine
-                strary = line.Split(",")
-                itemp = CSng(strary(0))
-                icol = CInt(strary(1))
-                line = Str(itemp) + ",  " & Str(icol)
-                If Ntype < 3 Then
-                    i2 = Ndim
-                Else
-                    i2 = NvarPD(i1)
-                End If
-                For i3 = 1 To i2
-                    itemp = CSng(strary(i3 + 1))
-                    If i3 <= 3 Then
-                        RoundTreat(kind(4), nx(4), itemp)
-                    Else
-                        RoundTreat(kind(5), nx(5), itemp)
-                    End If
-                    line = line & ",  " & Str(itemp)
-                Next i3
-                sw2.WriteLine(line)
-            Next i1
-            For i = 1 To 3
-                line = sr2.ReadLine
-                sw2.WriteLine(line)
-            Next i
-
-            '境界条件データ
-            '
-            If Ntype = 1 Then
-                i2 = 3
-            Else
-                i2 = 6
-            End If
-            For i1 = 1 To Nbound
-                line = sr2.ReadLine
-                strary = line.Split(",")
-                itemp = CSng(strary(0))
-                icol = CInt(strary(1))
-                line = Str(itemp) + ",  " & Str(icol)
-                For i3 = 1 To i2
-                    itemp = CSng(strary(i3 + 1))
-                    If i3 <= 3 Then
-                        RoundTreat(kind(4), nx(4), itemp)
-                    Else
-                        RoundTreat(kind(5), nx(5), itemp)
-                    End If
-                    line = line & ",  " & Str(itemp)
-                Next i3
-                sw2.WriteLine(line)
-            Next i1
-            line = sr2.ReadLine
-            sw2.WriteLine(line)
-        Next N
-        '
-        '有効振動外力データ(KAnal=1)
-        '
-        If KAnal = 1 Then
-            For i = 1 To 3
-                line = sr2.ReadLine
-                sw2.WriteLine(line)
-            Next i
-        End If
-
-        '
-        '変位(KAnal=1 or 0)
-        '
-        For i = 1 To 3
-            line = sr2.ReadLine
-            sw2.WriteLine(line)
-        Next i
-        ' At most seven rows are read, and the loop stops right after the 全δ row, so fewer rows
-        ' ahead of it are also handled. Fvx, Fvy and Fvz use index 4, and other labels use index
-        ' 5.
-        For i = 1 To 7
-            line = sr2.ReadLine
-            strary = line.Split(",")
-            itemp = CSng(strary(1))
-            If strary(0) = "全δ" Then
-                RoundTreat(kind(1), nx(1), itemp)
-            ElseIf strary(0) = "Ｆvx" Or strary(0) = "Ｆvy" Or strary(0) = "Ｆvz" Then
-                RoundTreat(kind(4), nx(4), itemp)
-            Else '復元力
-                RoundTreat(kind(5), nx(5), itemp)
-            End If
-            line = strary(0) & ",  "
-            ' Fields are padded to columns 10, 30 and 42. Space raises an error on a negative
-            ' count, so each part must fit before its column. Example: "全δ,  " is 5 characters and
-            ' gets 5 spaces.
-            line = line & Space(10 - Len(line)) & Str(itemp) & ",  "
-            icol = CInt(strary(2))
-            line = line & Space(30 - Len(line)) & Str(icol) & ",  "
-            itemp = CSng(strary(3))
-            line = line & Space(42 - Len(line)) & Str(itemp)
-            sw2.WriteLine(line)
-            If strary(0) = "全δ" Then
-                Exit For
-            End If
-        Next i
-        ' Ndim rows follow: the first three use index 1 and the rest use index 2.
-        For i = 1 To Ndim
-            line = sr2.ReadLine
-            strary = line.Split(",")
-            itemp = CSng(strary(1))
-            If i <= 3 Then
-                RoundTreat(kind(1), nx(1), itemp)
-            Else
-                RoundTreat(kind(2), nx(2), itemp)
-            End If
-            line = strary(0) & ",  "
-            line = line & Space(10 - Len(line)) & Str(itemp) & ",  "
-            icol = CInt(strary(2))
-            line = line & Space(30 - Len(line)) & Str(icol) & ",  "
-            itemp = CSng(strary(3))
-            line = line & Space(42 - Len(line)) & Str(itemp)
-            sw2.WriteLine(line)
-        Next i
-        For i = 1 To 4
-            line = sr2.ReadLine
-            sw2.WriteLine(line)
-        Next i
-        If Ntype = 1 Then
-            For i = 1 To 9
+            ' At most seven rows are read, and the loop stops right after the 全δ row, so fewer rows
+            ' ahead of it are also handled. Fvx, Fvy and Fvz use index 4, and other labels use index
+            ' 5.
+            For i = 1 To 7
                 line = sr2.ReadLine
                 strary = line.Split(",")
                 itemp = CSng(strary(1))
-                If i <= 2 Or i = 9 Then
-                    RoundTreat(kind(3), nx(3), itemp)
-                Else
+                If strary(0) = "全δ" Then
+                    RoundTreat(kind(1), nx(1), itemp)
+                ElseIf strary(0) = "Ｆvx" Or strary(0) = "Ｆvy" Or strary(0) = "Ｆvz" Then
                     RoundTreat(kind(4), nx(4), itemp)
-                End If
-                line = strary(0) & ",  "
-                ' Stress rows use columns 12, 32, 44 and 56, with the same limit on field length.
-                line = line & Space(12 - Len(line)) & Str(itemp) & ",  "
-                icol = CInt(strary(2))
-                line = line & Space(32 - Len(line)) & Str(icol) & ",  "
-                icol = CInt(strary(3))
-                line = line & Space(44 - Len(line)) & Str(icol)
-                itemp = CSng(strary(4))
-                line = line & Space(56 - Len(line)) & Str(itemp)
-                sw2.WriteLine(line)
-            Next i
-        Else
-            For i = 1 To 20
-                line = sr2.ReadLine
-                strary = line.Split(",")
-                itemp = CSng(strary(1))
-                If i <= 2 Or i >= 15 Then
-                    RoundTreat(kind(3), nx(3), itemp)
-                ElseIf i > 2 And i < 9 Then
-                    RoundTreat(kind(4), nx(4), itemp)
-                Else
+                Else '復元力
                     RoundTreat(kind(5), nx(5), itemp)
                 End If
                 line = strary(0) & ",  "
-                line = line & Space(12 - Len(line)) & Str(itemp) & ",  "
+                ' Fields are padded to columns 10, 30 and 42. Space raises an error on a negative
+                ' count, so each part must fit before its column. Example: "全δ,  " is 5 characters and
+                ' gets 5 spaces.
+                line = line & Space(10 - Len(line)) & Str(itemp) & ",  "
                 icol = CInt(strary(2))
-                line = line & Space(32 - Len(line)) & Str(icol) & ",  "
-                icol = CInt(strary(3))
-                line = line & Space(44 - Len(line)) & Str(icol)
-                itemp = CSng(strary(4))
-                line = line & Space(56 - Len(line)) & Str(itemp)
+                line = line & Space(30 - Len(line)) & Str(icol) & ",  "
+                itemp = CSng(strary(3))
+                line = line & Space(42 - Len(line)) & Str(itemp)
+                sw2.WriteLine(line)
+                If strary(0) = "全δ" Then
+                    Exit For
+                End If
+            Next i
+            ' Ndim rows follow: the first three use index 1 and the rest use index 2.
+            For i = 1 To Ndim
+                line = sr2.ReadLine
+                strary = line.Split(",")
+                itemp = CSng(strary(1))
+                If i <= 3 Then
+                    RoundTreat(kind(1), nx(1), itemp)
+                Else
+                    RoundTreat(kind(2), nx(2), itemp)
+                End If
+                line = strary(0) & ",  "
+                line = line & Space(10 - Len(line)) & Str(itemp) & ",  "
+                icol = CInt(strary(2))
+                line = line & Space(30 - Len(line)) & Str(icol) & ",  "
+                itemp = CSng(strary(3))
+                line = line & Space(42 - Len(line)) & Str(itemp)
                 sw2.WriteLine(line)
             Next i
-        End If
-        ' Copying ends after this line, and any later lines of the source are not written.
-        line = sr2.ReadLine
-        sw2.WriteLine(line)
-        sr2.Close()
-        sw2.Close()
+            For i = 1 To 4
+                line = sr2.ReadLine
+                sw2.WriteLine(line)
+            Next i
+            If Ntype = 1 Then
+                For i = 1 To 9
+                    line = sr2.ReadLine
+                    strary = line.Split(",")
+                    itemp = CSng(strary(1))
+                    If i <= 2 Or i = 9 Then
+                        RoundTreat(kind(3), nx(3), itemp)
+                    Else
+                        RoundTreat(kind(4), nx(4), itemp)
+                    End If
+                    line = strary(0) & ",  "
+                    ' Stress rows use columns 12, 32, 44 and 56, with the same limit on field length.
+                    line = line & Space(12 - Len(line)) & Str(itemp) & ",  "
+                    icol = CInt(strary(2))
+                    line = line & Space(32 - Len(line)) & Str(icol) & ",  "
+                    icol = CInt(strary(3))
+                    line = line & Space(44 - Len(line)) & Str(icol)
+                    itemp = CSng(strary(4))
+                    line = line & Space(56 - Len(line)) & Str(itemp)
+                    sw2.WriteLine(line)
+                Next i
+            Else
+                For i = 1 To 20
+                    line = sr2.ReadLine
+                    strary = line.Split(",")
+                    itemp = CSng(strary(1))
+                    If i <= 2 Or i >= 15 Then
+                        RoundTreat(kind(3), nx(3), itemp)
+                    ElseIf i > 2 And i < 9 Then
+                        RoundTreat(kind(4), nx(4), itemp)
+                    Else
+                        RoundTreat(kind(5), nx(5), itemp)
+                    End If
+                    line = strary(0) & ",  "
+                    line = line & Space(12 - Len(line)) & Str(itemp) & ",  "
+                    icol = CInt(strary(2))
+                    line = line & Space(32 - Len(line)) & Str(icol) & ",  "
+                    icol = CInt(strary(3))
+                    line = line & Space(44 - Len(line)) & Str(icol)
+                    itemp = CSng(strary(4))
+                    line = line & Space(56 - Len(line)) & Str(itemp)
+                    sw2.WriteLine(line)
+                Next i
+            End If
+            ' Copying ends after this line, and any later lines of the source are not written.
+            line = sr2.ReadLine
+            sw2.WriteLine(line)
+        End Using
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
