@@ -27,6 +27,9 @@ Public Class Bars3VRDraw
     Dim Ym1 As Single
     Dim Xmb As Single
     Dim Ymb As Single
+    ' The press point of a zoom drag, the fixed corner of its frame.
+    Dim Xms As Single
+    Dim Yms As Single
     Dim Xmove As Single
     Dim Ymove As Single
     Dim XYfocus As Rectangle
@@ -724,6 +727,13 @@ Public Class Bars3VRDraw
                 gr.DrawString(str1, fontb2, myBrush2, xs, ys)
             End If
         Next
+        fontb1.Dispose()
+        fontb2.Dispose()
+        titfont.Dispose()
+        myBrush1.Dispose()
+        myBrush2.Dispose()
+        mypen1.Dispose()
+        mypen2.Dispose()
 
     End Sub
 
@@ -919,6 +929,7 @@ Public Class Bars3VRDraw
             PictureBox1.Size = New System.Drawing.Size(Me.ClientSize.Width - 208, Me.ClientSize.Height - 152)
             InitFlag = 2
             KparamChange = 1
+            PicImage.Dispose()
             PicImage = New System.Drawing.Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -1080,6 +1091,7 @@ Public Class Bars3VRDraw
         KparamChange = 1
         ZRotate = 0.0
         DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New System.Drawing.Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
 
@@ -1127,6 +1139,8 @@ Public Class Bars3VRDraw
                         Ymb = e.Y
                         Xmouse(1) = Xmb
                         Ymouse(1) = Ymb
+                        Xms = Xmb
+                        Yms = Ymb
                         ' KmouseDrag 1 starts a box selection.
                         KmouseDrag = 1
                     End If
@@ -1136,6 +1150,9 @@ Public Class Bars3VRDraw
                         e.Y < PictureBox1.Height Then
                     Xm0 = e.X
                     Ym0 = e.Y
+                    ' A release without a move past the dead zone then pans by nothing.
+                    Xm1 = e.X
+                    Ym1 = e.Y
                 End If
             Case Windows.Forms.MouseButtons.Right
                 ' Undoes pan and zoom: a bitmap point p is shown at Xmove + DrawRatio * p.
@@ -1196,9 +1213,12 @@ Public Class Bars3VRDraw
                         End If
                         Xmb = e.X
                         Ymb = e.Y
+                        ' The frame runs from the press point to the cursor, and Xmouse(1) and
+                        ' Ymouse(1) are kept as the smaller corner.
+                        Xmouse(1) = Xms
+                        Ymouse(1) = Yms
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
-                        ' Xmouse(1) and Ymouse(1) are kept as the smaller corner.
                         If Xmouse(1) > Xmouse(2) Then
                             xmx = Xmouse(1)
                             Xmouse(1) = Xmouse(2)
@@ -1387,6 +1407,7 @@ Public Class Bars3VRDraw
                     KmouseDrag = 1
                     InitFlag = 0
                     KparamChange = 1
+                    PicImage.Dispose()
                     PicImage = New System.Drawing.Bitmap(PictureBox1.Width, PictureBox1.Height)
                     InitDrawExe()
                 End If
@@ -1459,6 +1480,9 @@ Public Class Bars3VRDraw
 
         ' 構造図の印刷
         gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
+        titfont1.Dispose()
+        titfont2.Dispose()
+        myBrush.Dispose()
 
     End Sub
 

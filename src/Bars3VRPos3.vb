@@ -7,6 +7,8 @@ Public Class Bars3VRPos3
     Dim InitFlag, Kbackward, KdispENum, KdispPNum, KeyShift, KindRot, KmouseDrag, KparamChange, KstressDisp As Integer
     Dim Nstore As Integer
     Dim DispFactor, DrawRatio, Xm0, Ym0, Xm1, Ym1, Xmb, Ymb, Xmove, Ymove As Single
+    ' The press point of a zoom drag, the fixed corner of its frame.
+    Dim Xms, Yms As Single
     Dim XYfocus As Rectangle
     Dim KdispEStore(8), KdispPStore(8), KdrawStore(,), KE1Store(8), KE2Store(8) As Integer
     Dim Kelem(), KMDragStore(8), KsizeStore(8), KstdispStore(8) As Integer
@@ -193,6 +195,10 @@ Public Class Bars3VRPos3
                 End If
             Next
         End If
+        pen1.Dispose()
+        ftt.Dispose()
+        brush1.Dispose()
+        brush2.Dispose()
     End Sub
     Private Sub DispScale(ByVal k1 As Integer, ByVal k2 As Integer, ByVal dmax As Single, ByRef ratio As Single)
         Dim i, j, k, km1 As Integer
@@ -453,6 +459,9 @@ Public Class Bars3VRPos3
                 gr.DrawString(Stx, ft2, Brushes.Black, Xdtxt, Ydtxt)
             End If
         Next
+        ft1.Dispose()
+        ft2.Dispose()
+        pen1.Dispose()
     End Sub
     Private Sub ParamDisp()
         TextDispAll()
@@ -671,6 +680,7 @@ Public Class Bars3VRPos3
         ZRotate = 0
         Call DrawAreaSet()
         '
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Call InitDrawExe()
     End Sub
@@ -695,6 +705,7 @@ Public Class Bars3VRPos3
                 If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X : Ymb = e.Y
                     Xmouse(1) = Xmb : Ymouse(1) = Ymb
+                    Xms = Xmb : Yms = Ymb
                     ' A plain left press starts a rectangle zoom. The value 1 means no frame is on
                     ' screen yet.
                     KmouseDrag = 1
@@ -703,6 +714,8 @@ Public Class Bars3VRPos3
         ElseIf e.Button = MouseButtons.Middle Then
             If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                 Xm0 = e.X : Ym0 = e.Y
+                ' A release without a move past the dead zone then pans by nothing.
+                Xm1 = e.X : Ym1 = e.Y
             End If
         End If
     End Sub
@@ -730,9 +743,10 @@ Public Class Bars3VRPos3
                             Call DrawFocusRect2() : KmouseDrag = 1
                         End If
                         Xmb = e.X : Ymb = e.Y
+                        Xmouse(1) = Xms : Ymouse(1) = Yms
                         Xmouse(2) = Xmb : Ymouse(2) = Ymb
-                        ' The corners are kept ordered so Xmouse(1) <= Xmouse(2) and Ymouse(1) <=
-                        ' Ymouse(2).
+                        ' The frame runs from the press point to the cursor, with the corners
+                        ' ordered so Xmouse(1) <= Xmouse(2) and Ymouse(1) <= Ymouse(2).
                         If Xmouse(1) > Xmouse(2) Then
                             Ts = Xmouse(1) : Xmouse(1) = Xmouse(2) : Xmouse(2) = Ts
                         End If
@@ -873,6 +887,7 @@ Public Class Bars3VRPos3
                             For i = Kpe1 To Kpe2
                                 KdrawElem(i) = Kdraw2(i)
                             Next
+                            Kpe1 = 0
                         Else
                             ' From here Kpe1 only flags a new zoomed view: 0 means repaint as is,
                             ' 1 means push a new history entry and rebuild.
@@ -890,6 +905,7 @@ Public Class Bars3VRPos3
                     KmouseDrag = 1
                     InitFlag = 0
                     KparamChange = 1
+                    PicImage.Dispose()
                     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                     Call InitDrawExe()
                 End If
@@ -1032,6 +1048,7 @@ Public Class Bars3VRPos3
             ' Nstore is not advanced here, so this draw overwrites the current history slot.
             InitFlag = 2
             KparamChange = 1
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)

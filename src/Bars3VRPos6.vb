@@ -5,6 +5,8 @@ Public Class Bars3VRPos6
     Private KeyShift, KindRot, KmouseDrag, KparamChange As Integer
     Private Kstruct, LineWidth, Nstore As Integer
     Private DrawRatio, Xm0, Ym0, Xm1, Ym1, Xmb, Ymb As Single
+    ' The press point of a zoom drag, the fixed corner of its frame.
+    Private Xms, Yms As Single
     Private Xmove, Ymove As Single
     Private XYfocus As Rectangle
     Private KdispEStore(8), KdispPStore(8), KdrawStore(,) As Integer
@@ -138,6 +140,7 @@ Public Class Bars3VRPos6
             End If
         Next k
         Pn1.Dispose()
+        font1.Dispose() : font2.Dispose()
     End Sub
     ''' <summary>
     ''' Largest displacement length at joints of drawn elements. The root is taken once at the end,
@@ -398,6 +401,7 @@ Public Class Bars3VRPos6
         gr.DrawString(StrA, fontA, Brushes.White, x1, y1) : x1 = x + 1 : gr.DrawString(StrA, fontA, Brushes.White, x1, y1)
         x1 = x : y1 = y - 1 : gr.DrawString(StrA, fontA, Brushes.White, x1, y1) : y1 = y + 1 : gr.DrawString(StrA, fontA, Brushes.White, x1, y1)
         gr.DrawString(StrA, fontA, Brushes.Purple, x, y)
+        Pn1.Dispose() : fontA.Dispose()
     End Sub
     Private Sub ParamDisp()
         TextDispAll()
@@ -606,6 +610,7 @@ Public Class Bars3VRPos6
         ' new box.
         KmouseDrag = 0 : KindRot = 1 : KparamChange = 1 : ZRotate = 0.0#
         DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
     End Sub
@@ -632,12 +637,15 @@ Public Class Bars3VRPos6
                     If (e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height) Then
                         Xmb = e.X : Ymb = e.Y
                         Xmouse(1) = Xmb : Ymouse(1) = Ymb
+                        Xms = Xmb : Yms = Ymb
                         KmouseDrag = 1
                     End If
                 End If
             Case System.Windows.Forms.MouseButtons.Middle
                 If (e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height) Then
                     Xm0 = e.X : Ym0 = e.Y
+                    ' A release without a move past the dead zone then pans by nothing.
+                    Xm1 = e.X : Ym1 = e.Y
                 End If
             Case System.Windows.Forms.MouseButtons.Right
                 ' Maps the click from the zoomed, panned display back to bitmap pixels. With
@@ -678,6 +686,8 @@ Public Class Bars3VRPos6
                             Call DrawFocusRect2() : KmouseDrag = 1
                         End If
                         Xmb = e.X : Ymb = e.Y
+                        ' The frame runs from the press point to the cursor, smaller corner first.
+                        Xmouse(1) = Xms : Ymouse(1) = Yms
                         Xmouse(2) = Xmb : Ymouse(2) = Ymb
                         If (Xmouse(1) > Xmouse(2)) Then
                             ktemp = CInt(Xmouse(1)) : Xmouse(1) = Xmouse(2) : Xmouse(2) = ktemp
@@ -816,7 +826,7 @@ Public Class Bars3VRPos6
                     Nstore = Nstore + 1
                     ' KmouseDrag 1 makes DrawExecute rebuild the bounding box without recentring
                     ' or rotating, so the zoom keeps the current orientation.
-                    KmouseDrag = 1 : InitFlag = 0 : KparamChange = 1
+                    KmouseDrag = 1 : InitFlag = 0 : KparamChange = 1 : PicImage.Dispose()
                     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height) : Call InitDrawExe()
                 End If
                 KmouseDrag = 0
@@ -874,6 +884,7 @@ Public Class Bars3VRPos6
         g.DrawString(strA, font2, bldr1, 20, 120)
         ' The image is always printed at 600×450, whatever the box size.
         g.DrawImage(PictureBox1.Image, 20, 140, 600, 450)
+        font1.Dispose() : font2.Dispose() : bldr1.Dispose()
     End Sub
 
     Private Sub Bars3VRPos6_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown
@@ -921,7 +932,7 @@ Public Class Bars3VRPos6
             If (Me.Width < 792) Then Me.Width = 792
             If (Me.Height < 651) Then Me.Height = 651
             PictureBox1.Size = New System.Drawing.Size(Me.ClientSize.Width - 176, Me.ClientSize.Height - 160)
-            InitFlag = 2 : KparamChange = 1
+            InitFlag = 2 : KparamChange = 1 : PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             gr = Graphics.FromImage(PictureBox1.Image)

@@ -15,6 +15,9 @@ Public Class Bars3VRPos9
     Dim TimeWait As Single
     Dim Xmb As Single
     Dim Ymb As Single
+    ' The press point of a zoom drag, the fixed corner of its frame.
+    Dim Xms As Single
+    Dim Yms As Single
     Dim XYfocus As Rectangle
     Dim TransMatA(4, 4) As Single
 
@@ -80,7 +83,12 @@ Public Class Bars3VRPos9
                     Ymodel2(i) = Ydata(i) - CenterPos(2) + DispRatio * Tdisp(i, 2)
                     Zmodel2(i) = Zdata(i) - CenterPos(3) + DispRatio * Tdisp(i, 3)
                 Next i
+                ' The frames are turned by the accumulated rotation TransMatA, as DrawExecute2 turns
+                ' them; TransMat holds only the last rotation step.
+                Dim tm(,) As Single = TransMat
+                TransMat = TransMatA
                 ModelTrans(Npoint, Xmodel2, Ymodel2, Zmodel2)
+                TransMat = tm
                 CoordiChange2(Rlenmodel)
                 Call Bars3VRCom.PerspecCalc(KE1, KE2, RlenScreen, _
                                        Xview2, Yview2, Zview2, Xscreen2, Yscreen2)
@@ -177,69 +185,72 @@ Public Class Bars3VRPos9
     Private Sub CfileInput2U(ByVal fxx As String, ByRef delta As Single)
         '　　　　　　　　　　　　　　　　　（ユーザー座標系）
         '  z軸方向が上向き指定
-        Dim sr As New System.IO.StreamReader(fxx)
-        'StreamReader の新しいインスタンスを生成する
         Dim str As String
         Dim cone() As String  'カンマで区切った結果を受け取る配列
         Dim i, ke, icyc, n, j, k, m, kc As Integer
         Dim rc As Single
 
-        delta = 0.0#
-        If (KAnal = 0) Then
-            kc = Kmax
-        Else
-            kc = NdivCyc
-        End If
-        n = 0
-        For icyc = 0 To kc
+        ' The reader is closed on every exit, also when a short or malformed file makes a read fail.
+        Using sr As New System.IO.StreamReader(fxx)
+            'StreamReader の新しいインスタンスを生成する
+            delta = 0.0#
             If (KAnal = 0) Then
-                n = icyc Mod Nstep
+                kc = Kmax
+            Else
+                kc = NdivCyc
             End If
-            If (n = 0 Or icyc = kc) Then
+            n = 0
+            For icyc = 0 To kc
                 If (KAnal = 0) Then
-                    Do
-                        str = sr.ReadLine 'ファイルを一行ずつ読み込む
-                        cone = str.Split(","c)
-                    Loop While cone(0) <> "＜時間メッシュ番号、時間＞"
-                    i = CInt(cone(1))
-                    TimeNew = CSng(cone(2))
-                Else
+                    n = icyc Mod Nstep
+                End If
+                If (n = 0 Or icyc = kc) Then
+                    If (KAnal = 0) Then
+                        Do
+                            str = sr.ReadLine 'ファイルを一行ずつ読み込む
+                            cone = str.Split(","c)
+                        Loop While cone(0) <> "＜時間メッシュ番号、時間＞"
+                        i = CInt(cone(1))
+                        TimeNew = CSng(cone(2))
+                    Else
+                        Do
+                            str = sr.ReadLine
+                            cone = str.Split(","c)
+                        Loop While cone(0) <> "＜周期内メッシュ番号、角度、周期内時間＞"
+                        i = CInt(cone(1))
+                        AngleN = CSng(cone(2))
+                        TimeNew = CSng(cone(3))
+                    End If
+                    ' A file that ends before the marker stops here, and the next read fails.
                     Do
                         str = sr.ReadLine
-                        cone = str.Split(","c)
-                    Loop While cone(0) <> "＜周期内メッシュ番号、角度、周期内時間＞"
-                    i = CInt(cone(1))
-                    AngleN = CSng(cone(2))
-                    TimeNew = CSng(cone(3))
-                End If
-                Do
-                Loop While sr.ReadLine <> "＜変位データ＞"
-                str = sr.ReadLine
-                For i = 1 To Npoint
+                    Loop Until str = "＜変位データ＞" Or str Is Nothing
                     str = sr.ReadLine
-                    cone = str.Split(","c)
-                    For m = 1 To 3
-                        Tdisp(i, m) = CSng(cone(m + 1))
-                    Next m
-                Next i
-                For ke = KE1 To KE2
-                    If (KdrawElem(ke) > 0) Then
-                        For j = 1 To 2
-                            k = NNelem(ke, j)
-                            For m = 1 To 3
-                                ' This maximum is of single components, not vector length, taken
-                                ' over every selected frame; (3,4,0) gives 4 here.
-                                rc = Abs(Tdisp(k, m))
-                                If (rc > delta) Then
-                                    delta = rc
-                                End If
-                            Next m
-                        Next j
-                    End If
-                Next ke
-            End If
-        Next icyc
-        sr.Close()
+                    For i = 1 To Npoint
+                        str = sr.ReadLine
+                        cone = str.Split(","c)
+                        For m = 1 To 3
+                            Tdisp(i, m) = CSng(cone(m + 1))
+                        Next m
+                    Next i
+                    For ke = KE1 To KE2
+                        If (KdrawElem(ke) > 0) Then
+                            For j = 1 To 2
+                                k = NNelem(ke, j)
+                                For m = 1 To 3
+                                    ' This maximum is of single components, not vector length, taken
+                                    ' over every selected frame; (3,4,0) gives 4 here.
+                                    rc = Abs(Tdisp(k, m))
+                                    If (rc > delta) Then
+                                        delta = rc
+                                    End If
+                                Next m
+                            Next j
+                        End If
+                    Next ke
+                End If
+            Next icyc
+        End Using
     End Sub
     Private Sub CoordiChange2(ByVal rlenb As Single)
         '座標変換計算２　　（ユーザー座標系）
@@ -412,6 +423,9 @@ Public Class Bars3VRPos9
             sb = sb + "    角度" + Str(AngleN)
         End If
         gr.DrawString(sb, fnt, drb, 10, 10)
+        fnt.Dispose()
+        drb.Dispose()
+        yel.Dispose()
         System.Windows.Forms.Application.DoEvents()
 
     End Sub
@@ -815,7 +829,7 @@ Public Class Bars3VRPos9
                 Call DrawExecute2(g1, deltamax)
                 System.Windows.Forms.Application.DoEvents()
                 Call SfileName(fxm, fxb, kh, kn)
-                If (kh < 0) Then Exit Sub
+                If (kh < 0) Then Exit For
                 ' Fx holds each frame file while saving and is set back to the base name
                 ' afterwards.
                 Fx = fxb
@@ -895,6 +909,8 @@ Public Class Bars3VRPos9
                     Ymb = e.Y
                     Xmouse(1) = Xmb
                     Ymouse(1) = Ymb
+                    Xms = Xmb
+                    Yms = Ymb
                     KmouseDrag = 1
                 End If
             End If
@@ -928,6 +944,9 @@ Public Class Bars3VRPos9
                         End If
                         Xmb = e.X
                         Ymb = e.Y
+                        ' The frame runs from the press point to the cursor, smaller corner first.
+                        Xmouse(1) = Xms
+                        Ymouse(1) = Yms
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
                         If (Xmouse(1) > Xmouse(2)) Then
@@ -1015,7 +1034,7 @@ Public Class Bars3VRPos9
                             Call Bars3VRCom.RotateCalc(ka(1), dc)
                             ' RotateCalc can return zero or less to cancel; the method then
                             ' returns without redrawing.
-                            If (ka(1) <= 0) Then Exit Sub
+                            If (ka(1) <= 0) Then g1.Dispose() : Exit Sub
                             '視点の仰角度計算
                             EyeAngle = Atan(Eyeh / Rlenmodel) * 180.0 / 3.141593F
 
@@ -1220,8 +1239,10 @@ Public Class Bars3VRPos9
         '変位の倍率変更時の図形の再描画
         DispRatio = CSng(Val(TextBox4.Text))
         KmouseDrag = 0
-        ' InitFlag=0 with KmouseDrag=0 recentres the model and resets the rotation to ZRotate.
+        ' InitFlag=0 with KmouseDrag=0 recentres the model and resets the rotation to ZRotate, and
+        ' KparamChange=1 projects it again and refits the scale to the frames at the new ratio.
         InitFlag = 0
+        KparamChange = 1
         KmousePoint = 0
         '全要素表示・目的の変位レベルでの初期図形描画
         MsgBox("変位作画の倍率を更新しました。", MsgBoxStyle.OkOnly, "変更実施")

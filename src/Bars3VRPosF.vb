@@ -77,9 +77,11 @@ Public Class Bars3VRPosF
             End If
             If JF = 1 Then Exit Do
 
+            ' A file cut off inside a block ends the reading there, as the end of file does.
             Do
                 Line = SwK.ReadLine()
-            Loop Until Line = "＜変位データ＞"
+            Loop Until Line = "＜変位データ＞" Or Line Is Nothing
+            If Line Is Nothing Then Exit Do
 
             Line = SwK.ReadLine()  'ヘッダー行の読込み
 
@@ -351,9 +353,9 @@ Public Class Bars3VRPosF
         SwK.WriteLine(A)
         CalcRes += vbNewLine + A
 
-        ' The frequency step is one over the analysed span; Dt = 0.01 and 512 samples give 1 /
-        ' 5.11 ≈ 0.196 Hz.
-        Freq = 1 / (TimeE - TimeStart)
+        ' The frequency step is one over the sample count times the step; Dt = 0.01 and 512
+        ' samples give 1 / 5.12 ≈ 0.195 Hz.
+        Freq = 1 / (Dt * NT)
         For I = 0 To K - 1
             FreqI = Freq * I
             A = Str(I) + ",  " + Str(FreqI)
@@ -431,8 +433,9 @@ Public Class Bars3VRPosF
         Next
 
         ' Amplitudes at or below 1e-5 of the peak become 0; a peak of 2.0 zeroes anything up to
-        ' 2.0E-5. When every spectrum is zero, all ratios become 0 and nothing is divided.
+        ' 2.0E-5. Without a peak above zero frequency, all ratios stay 0 and nothing is divided.
         F1min = Fmax * 1.0E-5
+        If Fmax = 0 Then Exit Sub
         For I = 0 To np - 1
             If FTdata1(I) > F1min Then
                 SpectR1(I) = FTdata1(I) / Fmax
