@@ -19,6 +19,23 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Public Sub DamperBetweenTwoNodesActsAlikeWhicheverEndComesFirst()
+        Dim dir = Sample()
+        ' Node 3 is lowered, so a damper from node 2 to node 3 runs askew in X and Z.
+        Dim st = Path.Combine(dir, "frame.txt")
+        File.WriteAllText(st, File.ReadAllText(st).Replace("3,4,0,3", "3,4,0,2"))
+        Dim dat = Path.Combine(dir, "frameVR.dat")
+        Dim text = File.ReadAllText(dat).Replace("ダンパー数, 0", "ダンパー数, 1")
+        Dim peaks As New List(Of Single)
+        For Each ends In {"2,  3", "3,  2"}
+            File.WriteAllText(dat, text.Replace("材料データ数, 1" & vbLf, "材料データ数, 1" & vbLf &
+                "＜ダンパーデータ＞" & vbLf & " 1,  " & ends & ",  0,  0,  0,  500" & vbLf))
+            peaks.Add(CSng(LineOf(RunCalc(dir, "frameVR.dat", "1", "0.01", "10", "10"), "全δ").Split(","c)(1)))
+        Next
+        Assert.True(Math.Abs(peaks(0) - peaks(1)) <= 0.0001 * peaks(0), peaks(0) & " / " & peaks(1))
+    End Sub
+
+    <Fact>
     Public Sub ConditionsThatWouldStopTheRunAreRefused()
         Dim dir = Sample()
         For Each c In {({"0", "0.01", "10", "10"}, "計算打切り時間"), ({"1", "0", "10", "10"}, "計算打切り時間"),

@@ -32,6 +32,31 @@ Public Class Dat1Tests
     End Sub
 
     <Fact>
+    Public Sub NodesPastedIntoATableWithNoDirectionYetAreStoredOnNext()
+        Dim dir = Sample()
+        ReadData(dir, "frameVR.dat")
+        Dim dat1 As New Bars3VRDat1
+        dat1.Show()
+        dat1.Button1.PerformClick()
+        Dim dat2 = Opened(Of Bars3VRDat2)()
+        JLoadVib(1, 1) = 0
+        dat2.Button1.PerformClick()
+        dat2.Button1.PerformClick()
+        ' Node 2 with X and Y is pasted with the paste button.
+        dat2.DataGrid1.CurrentCell = dat2.DataGrid1(1, 0)
+        Clipboard.SetText("2" & vbTab & "1" & vbTab & "1")
+        Using New Answerer()
+            dat2.Button5.PerformClick()
+        End Using
+        Assert.Equal("振動外力節点データの入力", dat2.Label1.Text)
+        Assert.Equal(1, JLoadVib(1, 2))
+        dat2.Button1.PerformClick()
+        Assert.Equal(2, NLvib)
+        Assert.Equal(3, dat2.DataGrid1.ColumnCount)
+        dat2.Close()
+    End Sub
+
+    <Fact>
     Public Sub OutOfRangeValuesAreRefusedAndNothingIsStored()
         Dim dir = Sample()
         ReadData(dir, "frameVR.dat")

@@ -54,6 +54,8 @@ Public Class DataJobTests
         Dim dir = ReadStructure()
         ComputeMatrix(DialogResult.No)
         Assert.False(File.Exists(Path.Combine(dir, "frameVR.dat")))
+        ' No vibration data yet, as on a fresh start.
+        KAnal = 0 : NPvib = 0 : NLvib = 0 : NvibTime = 0
         Dim menu As New Bars3VRMenu
         menu.Show()
         Using New Answerer()
@@ -66,6 +68,41 @@ Public Class DataJobTests
         Assert.Equal(" 2,   .2041", LineOf(saved, " 2,"))
         Assert.Equal("［Bars3D構造ﾌｧｲﾙ］," & Fstruct, LineOf(saved, "［Bars3D構造ﾌｧｲﾙ］"))
         Assert.Equal(saved, UFileB(1))
+    End Sub
+
+    <Fact>
+    Public Sub StructureFileThatCannotBeOpenedOrReadIsNotListed()
+        Dim dir = Sample()
+        Dim st = Path.Combine(dir, "frame.txt")
+        Dim cut = Path.Combine(dir, "cut.txt")
+        File.WriteAllLines(cut, File.ReadAllLines(st).Take(8))
+        For Each c In {(st, "オープンエラー: 指定されたデータファイルが開けません！"), (cut, "ファイルエラー: 構造データファイルを読み込めません！")}
+            Fstruct = c.Item1
+            Using lock = If(c.Item1 = st, New FileStream(st, FileMode.Open, FileAccess.ReadWrite, FileShare.None), Nothing),
+                    ans As New Answerer()
+                Dim f As New AnalVDat6a
+                f.Show()
+                Assert.Equal(c.Item2, ans.Messages.Single())
+            End Using
+            Assert.NotEqual(c.Item1, UFileA(1))
+        Next
+        Assert.False(File.Exists(Path.Combine(dir, "Bars3VRUFileA.tmp")))
+        Assert.False(File.Exists(Path.Combine(dir, "Bars3VibRes.tmp")))
+    End Sub
+
+    <Fact>
+    Public Sub ElementsCrossingLevelAndUprightOnScreenAreDrawnFarthestFirst()
+        ' Element 1 lies level on the screen, nearer the eye; element 2 stands upright through its
+        ' middle, farther away.
+        ReDim NNelem(2, 2), Xmodel(4), Zmodel(4)
+        NNelem(1, 1) = 1 : NNelem(1, 2) = 2 : NNelem(2, 1) = 3 : NNelem(2, 2) = 4
+        Xscreen = New Single() {0, 0, 10, 5, 5}
+        Yscreen = New Single() {0, 5, 5, 0, 10}
+        Ymodel = New Single() {0, -5, -5, 5, 5}
+        KdrawElem = New Integer() {0, 1, 1}
+        Rlenmodel = 10 : Eyeh = 0
+        ElemSort(1, 2)
+        Assert.Equal(New Integer() {0, 2, 1}, KEorder)
     End Sub
 
     <Fact>
@@ -83,6 +120,10 @@ Public Class DataJobTests
                 If bmp.GetPixel(x, y).GetBrightness() < 0.5 Then dark += 1
             Next
         Next
+        ' A zoom frame dragged up and left keeps its press point as a corner, and a middle click
+        ' without a move keeps the pan.
+        Assert.Equal({150.0F, 170.0F, 250.0F, 250.0F}, DragUpLeft(draw.PictureBox1))
+        Assert.Equal({60.0F, 60.0F}, PanThenClick(draw, draw.PictureBox1))
         draw.Close()
         menu.Close()
         Assert.True(dark > 100, "dark pixels: " & dark)
@@ -123,6 +164,21 @@ Public Class DataJobTests
             wr.Show()
         End Using
         Assert.Equal(File.ReadAllText(Path.Combine(dir, "frameVR.dat")), File.ReadAllText(Path.Combine(dir, "copy.dat")))
+    End Sub
+
+    <Fact>
+    Public Sub DataFileThatFailsToReadIsNotListed()
+        Dim dir = Sample()
+        Fm = Path.Combine(dir, "cut.dat")
+        File.WriteAllLines(Fm, File.ReadAllLines(Path.Combine(dir, "frameVR.dat")).Take(12))
+        InOut = 0
+        Using ans As New Answerer()
+            Dim rd As New AnalDat6
+            rd.Show()
+            Assert.Equal("ファイルエラー: 入力データファイルを読み込めません！", ans.Messages.Single())
+        End Using
+        Assert.NotEqual(Fm, UFileB(1))
+        Assert.False(File.Exists(Path.Combine(dir, "Bars3VibRes.tmp")))
     End Sub
 
     <Fact>

@@ -24,6 +24,23 @@ Public Class PostTests
         Dim row = File.ReadAllLines(r).SkipWhile(Function(l) Not l.StartsWith("＜時間メッシュ番号、時間＞, 100,")) _
             .SkipWhile(Function(l) l <> "＜変位データ＞").Skip(3).First().Split(","c)
         Assert.Equal(CSng(row(2)), Tdisp(2, 1))
+        ' A zoom frame dragged up and left keeps its press point as a corner, and a middle click
+        ' without a move keeps the pan.
+        Assert.Equal({150.0F, 170.0F, 250.0F, 250.0F}, DragUpLeft(pos6.PictureBox1))
+        Assert.Equal({60.0F, 60.0F}, PanThenClick(pos6, pos6.PictureBox1))
+        pos6.Close()
+        pos5.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DisplacementViewOfStepZeroDrawsAtScaleOne()
+        Dim r = Rep("1", "0.01", "10", "10")
+        Post(1, Fm, r)
+        Dim pos5 = Opened(Of Bars3VRPos5)()
+        pos5.TextBox1.Text = "0"
+        pos5.Button1.PerformClick()
+        Dim pos6 = Opened(Of Bars3VRPos6)()
+        Assert.Equal(1.0F, DispRatio)
         pos6.Close()
         pos5.Close()
     End Sub
@@ -41,6 +58,10 @@ Public Class PostTests
             pos5.Button1.PerformClick()
             Dim pos3 = Opened(Of Bars3VRPos3)()
             Assert.True(Kvalue > 0)
+            If shown = 0 Then
+                Assert.Equal({150.0F, 170.0F, 250.0F, 250.0F}, DragUpLeft(pos3.PictureBox1))
+                Assert.Equal({60.0F, 60.0F}, PanThenClick(pos3, pos3.PictureBox1))
+            End If
             pos3.Close()
             shown += 1
         Next
@@ -62,6 +83,21 @@ Public Class PostTests
         End Using
         pos9.Close()
         Assert.True(Directory.GetFiles(Path.GetDirectoryName(r), "*.jpg").Length >= 11)
+    End Sub
+
+    <Fact>
+    Public Sub AnimationRefitsItsScaleToANewRatioAndKeepsTheZoomFrameCorner()
+        Dim r = Rep("1", "0.01", "10", "10")
+        Post(4, Fm, r)
+        Dim pos9 = Opened(Of Bars3VRPos9)()
+        Dim span = XaxisMax - XaxisMin
+        pos9.TextBox4.Text = Str(100 * DispRatio)
+        Using New Answerer()
+            pos9.Button10.PerformClick()
+        End Using
+        Assert.True(XaxisMax - XaxisMin > 2 * span, span & " / " & (XaxisMax - XaxisMin))
+        Assert.Equal({150.0F, 170.0F, 250.0F, 250.0F}, DragUpLeft(pos9.PictureBox1))
+        pos9.Close()
     End Sub
 
     <Fact>

@@ -106,6 +106,42 @@ Public Module TestHelp
         f.Button1.PerformClick()
     End Sub
 
+    ''' <summary>Raises a mouse press ("Down"), move or release ("Up") on a control, as a user's would.</summary>
+    Public Sub Mouse(ByVal c As Control, ByVal kind As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        GetType(Control).GetMethod("OnMouse" & kind, BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(c, {New MouseEventArgs(button, 1, x, y, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' A zoom frame dragged up and to the left from (250, 250) to (150, 170) over two moves, then
+    ''' refused; returns its corners as they stood before the release.
+    ''' </summary>
+    Public Function DragUpLeft(ByVal pb As Control) As Single()
+        Mouse(pb, "Down", MouseButtons.Left, 250, 250)
+        Mouse(pb, "Move", MouseButtons.Left, 200, 210)
+        Mouse(pb, "Move", MouseButtons.Left, 150, 170)
+        Dim corners = {Xmouse(1), Ymouse(1), Xmouse(2), Ymouse(2)}
+        Using New Answerer(DialogResult.No)
+            Mouse(pb, "Up", MouseButtons.Left, 150, 170)
+        End Using
+        Return corners
+    End Function
+
+    ''' <summary>
+    ''' A middle-button pan by 60 to the right, then a middle click that does not move; returns the
+    ''' view's pan offset after each.
+    ''' </summary>
+    Public Function PanThenClick(ByVal view As Form, ByVal pb As Control) As Single()
+        Dim xmove = view.GetType().GetField("Xmove", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Mouse(pb, "Down", MouseButtons.Middle, 100, 100)
+        Mouse(pb, "Move", MouseButtons.Middle, 160, 100)
+        Mouse(pb, "Up", MouseButtons.Middle, 160, 100)
+        Dim first = CSng(xmove.GetValue(view))
+        Mouse(pb, "Down", MouseButtons.Middle, 200, 200)
+        Mouse(pb, "Up", MouseButtons.Middle, 200, 200)
+        Return {first, CSng(xmove.GetValue(view))}
+    End Function
+
     ''' <summary>The last line of a file that starts with the given text.</summary>
     Public Function LineOf(ByVal file As String, ByVal start As String) As String
         Return IO.File.ReadAllLines(file).Last(Function(l) l.StartsWith(start))
