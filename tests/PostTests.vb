@@ -13,7 +13,7 @@ Public Class PostTests
     End Function
 
     <Fact>
-    Public Sub DisplacementViewOfTheLastStepOffTheOutputGrid()
+    Public Sub DisplacementViewOfTheLastStepOffTheOutputGridAndOfStepZero()
         Dim r = Rep("1", "0.01", "10", "30")
         Post(1, Fm, r)
         Dim pos5 = Opened(Of Bars3VRPos5)()
@@ -29,19 +29,11 @@ Public Class PostTests
         Assert.Equal({150.0F, 170.0F, 250.0F, 250.0F}, DragUpLeft(pos6.PictureBox1))
         Assert.Equal({60.0F, 60.0F}, PanThenClick(pos6, pos6.PictureBox1))
         pos6.Close()
-        pos5.Close()
-    End Sub
-
-    <Fact>
-    Public Sub DisplacementViewOfStepZeroDrawsAtScaleOne()
-        Dim r = Rep("1", "0.01", "10", "10")
-        Post(1, Fm, r)
-        Dim pos5 = Opened(Of Bars3VRPos5)()
+        ' At step 0 nothing has moved yet, and the displacements are drawn at scale 1.
         pos5.TextBox1.Text = "0"
         pos5.Button1.PerformClick()
-        Dim pos6 = Opened(Of Bars3VRPos6)()
         Assert.Equal(1.0F, DispRatio)
-        pos6.Close()
+        Opened(Of Bars3VRPos6)().Close()
         pos5.Close()
     End Sub
 
