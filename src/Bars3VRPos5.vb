@@ -68,7 +68,7 @@ Public Class Bars3VRPos5
             If sr.ReadLine = "＜変位データ＞" Then
                 Exit Do
             End If
-        Loop
+        Loop Until sr.EndOfStream
         ' Skip the column heading under the marker.
         sr.ReadLine()
         For i = 1 To Npoint
@@ -162,7 +162,7 @@ Public Class Bars3VRPos5
             If avtxt = "＜変位データ＞" Then
                 Exit Do
             End If
-        Loop
+        Loop Until sr.EndOfStream
         avtxt = sr.ReadLine
         For i = 1 To Npoint
             avtxt = sr.ReadLine
@@ -172,7 +172,7 @@ Public Class Bars3VRPos5
             If avtxt = "＊＊ 応力・軸力等の出力 ＊＊" Then
                 Exit Do
             End If
-        Loop
+        Loop Until sr.EndOfStream
         avtxt = sr.ReadLine
         ' Each element has two rows, one per end. Column 1 is the element number, column 2 the
         ' node number, and stresses start at column 3.
@@ -239,7 +239,7 @@ Public Class Bars3VRPos5
             If avtxt = "＜振動外力と変位の最大値データ＞" Then
                 Exit Do
             End If
-        Loop
+        Loop Until sr.EndOfStream
         avtxt = sr.ReadLine
         Res = avtxt
         avtxt = sr.ReadLine
@@ -268,7 +268,7 @@ Public Class Bars3VRPos5
             If avtxt = "＜応力・軸力等の最大・最小値データ＞" Then
                 Exit Do
             End If
-        Loop
+        Loop Until sr.EndOfStream
         avtxt = sr.ReadLine
         Res = avtxt
         avtxt = sr.ReadLine

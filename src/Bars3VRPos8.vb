@@ -174,10 +174,12 @@ Public Class Bars3VRPos8
                 Exit Do
             End If
             ' Skip to the displacement marker. The line right after it is also skipped before the
-            ' node rows start.
+            ' node rows start. A file cut off inside a block ends the reading there, as the end of
+            ' file does.
             Do
                 St = Fgr.ReadLine
-            Loop Until St = "＜変位データ＞"
+            Loop Until St = "＜変位データ＞" Or St Is Nothing
+            If St Is Nothing Then Exit Do
             St = Fgr.ReadLine
             For J = 1 To Npoint
                 ' Each row is time, node number, then NX values. N picks the component column: 1
