@@ -54,27 +54,27 @@ Partial Public Class Bars3VRCal3
 
         ' Damping forces are subtracted only when KindVEqua is 1; otherwise TfD keeps no damping
         ' term.
-        If Bars3VRCom.KindVEqua = 1 Then
+        If KindVEqua = 1 Then
             ' The predicted velocity is Vel1 + (DTime / 2) * Accel1.
-            Coef = 0.5 * Bars3VRCom.DTime
+            Coef = 0.5 * DTime
             ' With KindDamp 1 and no discrete dampers, CmatSet fills only diagonal positions of
             ' Cmatb, so the full product reduces to one term per row.
-            If Bars3VRCom.KindDamp = 1 And Bars3VRCom.Ndamp = 0 Then
-                For I = 1 To Bars3VRCom.Norder
+            If KindDamp = 1 And Ndamp = 0 Then
+                For I = 1 To Norder
                     Sum = Cmatb(Idiag(I)) * (Vel1(I) + Coef * Accel1(I))
                     TfD(I) = TfD(I) - Sum
                 Next I
             Else
-                For I = 1 To Bars3VRCom.Norder
+                For I = 1 To Norder
                     Sum = 0.0
                     For K = Idiag(I - 1) + 1 To Idiag(I)
                         J = I - (Idiag(I) - K)
                         Sum = Sum + Cmatb(K) * (Vel1(J) + Coef * Accel1(J))
                     Next K
-                    If I < Bars3VRCom.Norder Then
+                    If I < Norder Then
                         Kend = I + mh - 1
-                        If Kend > Bars3VRCom.Norder Then
-                            Kend = Bars3VRCom.Norder
+                        If Kend > Norder Then
+                            Kend = Norder
                         End If
                         For K = I + 1 To Kend
                             J = Idiag(K) - K + I
@@ -89,23 +89,23 @@ Partial Public Class Bars3VRCal3
         End If
 
         ' This is the Newmark predictor term. For example, Beta = 0.25 gives 0.25 * DTime^2.
-        Coef = (0.5 - Beta) * Bars3VRCom.DTime * Bars3VRCom.DTime
-        For I = 1 To Bars3VRCom.Norder
+        Coef = (0.5 - Beta) * DTime * DTime
+        For I = 1 To Norder
             Sum = 0.0
             For K = Idiag(I - 1) + 1 To Idiag(I)
                 J = I - (Idiag(I) - K)
-                Dpred = Disp1(J) + Bars3VRCom.DTime * Vel1(J) + Coef * Accel1(J)
+                Dpred = Disp1(J) + DTime * Vel1(J) + Coef * Accel1(J)
                 Sum = Sum + RKmatb(K) * Dpred
             Next K
-            If I < Bars3VRCom.Norder Then
+            If I < Norder Then
                 Kend = I + mh - 1
-                If Kend > Bars3VRCom.Norder Then
-                    Kend = Bars3VRCom.Norder
+                If Kend > Norder Then
+                    Kend = Norder
                 End If
                 For K = I + 1 To Kend
                     J = Idiag(K) - K + I
                     If J > Idiag(K - 1) Then
-                        Dpred = Disp1(K) + Bars3VRCom.DTime * Vel1(K) + Coef * Accel1(K)
+                        Dpred = Disp1(K) + DTime * Vel1(K) + Coef * Accel1(K)
                         Sum = Sum + RKmatb(J) * Dpred
                     End If
                 Next K
@@ -117,20 +117,20 @@ Partial Public Class Bars3VRCal3
 
         ' Prescribed accelerations are imposed before the solve, and only while vibration loading
         ' is on.
-        If Bars3VRCom.KindLvib = 1 And KVibOff = 0 Then
-            For I = 1 To Bars3VRCom.NLvib
+        If KindLvib = 1 And KVibOff = 0 Then
+            For I = 1 To NLvib
                 K = KCLvib(I)
                 Acc = Accel2(K)
-                RestCond(K, Mband, Bars3VRCom.Norder, CSng(Acc))
+                RestCond(K, Mband, Norder, CSng(Acc))
             Next I
         End If
 
         ' On return TfD holds the solution, which is read back below.
-        Solver1(Bars3VRCom.Norder)
-        Solver2(Mband, Bars3VRCom.Norder)
+        Solver1(Norder)
+        Solver2(Mband, Norder)
 
         ' Degrees of freedom flagged in KAccSet keep the acceleration already set in Accel2.
-        For I = 1 To Bars3VRCom.Norder
+        For I = 1 To Norder
             If KAccSet(I) = 0 Then
                 Accel2(I) = CSng(TfD(I))
             End If
@@ -148,10 +148,10 @@ Partial Public Class Bars3VRCal3
             Tk(I) = RMmatb(I)
         Next I
 
-        Solver1(Bars3VRCom.Norder)
-        Solver2(mh, Bars3VRCom.Norder)
+        Solver1(Norder)
+        Solver2(mh, Norder)
 
-        For I = 1 To Bars3VRCom.Norder
+        For I = 1 To Norder
             Accel2(I) = CSng(TfD(I))
         Next I
     End Sub
@@ -165,19 +165,19 @@ Partial Public Class Bars3VRCal3
         Dim I As Integer, J As Integer, K As Integer, Ndif As Integer, K1 As Integer, K2 As Integer
         Dim Nmax As Integer = 0
 
-        For J = 1 To Bars3VRCom.Nelem
-            I = Bars3VRCom.NNelem(J, 1)
-            K = Bars3VRCom.NNelem(J, 2)
+        For J = 1 To Nelem
+            I = NNelem(J, 1)
+            K = NNelem(J, 2)
             Ndif = Math.Abs(kcbuf(I) - kcbuf(K))
             If Ndif > Nmax Then
                 Nmax = Ndif
             End If
         Next J
 
-        If Bars3VRCom.Nspring > 0 Then
-            For K = 1 To Bars3VRCom.Nspring
-                K1 = Bars3VRCom.KPspring(K, 1)
-                K2 = Bars3VRCom.KPspring(K, 2)
+        If Nspring > 0 Then
+            For K = 1 To Nspring
+                K1 = KPspring(K, 1)
+                K2 = KPspring(K, 2)
                 ' A spring whose second node is 0 or less joins only one node and cannot widen the
                 ' band.
                 If K2 > 0 Then
@@ -189,12 +189,12 @@ Partial Public Class Bars3VRCal3
             Next K
         End If
 
-        If Bars3VRCom.Ndamp > 0 Then
-            For I = 1 To Bars3VRCom.Ndamp
-                K2 = Bars3VRCom.KPdamp(I, 2)
+        If Ndamp > 0 Then
+            For I = 1 To Ndamp
+                K2 = KPdamp(I, 2)
                 If K2 > 0 Then
                     K2 = kcbuf(K2)
-                    K1 = kcbuf(Bars3VRCom.KPdamp(I, 1))
+                    K1 = kcbuf(KPdamp(I, 1))
                     Ndif = Math.Abs(K1 - K2)
                     If Ndif > Nmax Then
                         Nmax = Ndif
@@ -203,7 +203,7 @@ Partial Public Class Bars3VRCal3
             Next I
         End If
 
-        mb = Bars3VRCom.Ndim * (Nmax + 1)
+        mb = Ndim * (Nmax + 1)
     End Sub
 
     ''' <summary>
@@ -217,9 +217,9 @@ Partial Public Class Bars3VRCal3
         Dim Kswap As Integer
         Dim Mmax As Integer = 0
 
-        For J = 1 To Bars3VRCom.Nelem
-            I = Bars3VRCom.NNelem(J, 1)
-            K = Bars3VRCom.NNelem(J, 2)
+        For J = 1 To Nelem
+            I = NNelem(J, 1)
+            K = NNelem(J, 2)
             Kmin = kcbuf(I)
             Kmax = kcbuf(K)
             If Kmin > Kmax Then
@@ -236,10 +236,10 @@ Partial Public Class Bars3VRCal3
             End If
         Next J
 
-        If Bars3VRCom.Nspring > 0 Then
-            For K = 1 To Bars3VRCom.Nspring
-                K1 = Bars3VRCom.KPspring(K, 1)
-                K2 = Bars3VRCom.KPspring(K, 2)
+        If Nspring > 0 Then
+            For K = 1 To Nspring
+                K1 = KPspring(K, 1)
+                K2 = KPspring(K, 2)
                 If K2 > 0 Then
                     Kmin = kcbuf(K1)
                     Kmax = kcbuf(K2)
@@ -259,12 +259,12 @@ Partial Public Class Bars3VRCal3
             Next K
         End If
 
-        If Bars3VRCom.Ndamp > 0 Then
-            For I = 1 To Bars3VRCom.Ndamp
-                Kmax = Bars3VRCom.KPdamp(I, 2)
+        If Ndamp > 0 Then
+            For I = 1 To Ndamp
+                Kmax = KPdamp(I, 2)
                 If Kmax > 0 Then
                     Kmax = kcbuf(Kmax)
-                    Kmin = kcbuf(Bars3VRCom.KPdamp(I, 1))
+                    Kmin = kcbuf(KPdamp(I, 1))
                     If Kmin > Kmax Then
                         Kswap = Kmin
                         Kmin = Kmax
@@ -290,26 +290,26 @@ Partial Public Class Bars3VRCal3
         ReDim Cmatb(NumEff)
         Dim I As Integer, Nc As Integer, K As Integer
 
-        If Bars3VRCom.KindDamp = 0 Then
+        If KindDamp = 0 Then
             For I = 1 To NumEff
                 ' Rayleigh damping reuses the stiffness storage layout position by position, so
                 ' RKmatb and RMmatb must share the same Idiag profile.
-                Cmatb(I) = Bars3VRCom.CoeffM * RMmatb(I) + Bars3VRCom.CoeffK * RKmatb(I)
+                Cmatb(I) = CoeffM * RMmatb(I) + CoeffK * RKmatb(I)
             Next I
         Else
             Nc = 0
             ' Cmatrix is consumed in node order, one value per node with Nodemb greater than 0, so
             ' its order must match that node sequence.
-            For I = 1 To Bars3VRCom.Nall
-                If Bars3VRCom.Nodemb(I) > 0 Then
+            For I = 1 To Nall
+                If Nodemb(I) > 0 Then
                     Nc = Nc + 1
                     K = Lcomp(I)
-                    Cmatb(Idiag(K)) = Bars3VRCom.Cmatrix(Nc)
+                    Cmatb(Idiag(K)) = Cmatrix(Nc)
                 End If
             Next I
         End If
 
-        If Bars3VRCom.Ndamp > 0 Then
+        If Ndamp > 0 Then
             DampSet()
         End If
     End Sub
@@ -320,26 +320,26 @@ Partial Public Class Bars3VRCal3
     ''' </summary>
     Private Sub CoeffMatrix(ByVal istage As Integer, ByVal ie As Integer)
         Dim I As Integer, J As Integer, K As Integer
-        Dim Mat As Integer = Bars3VRCom.NumMat(ie)
+        Dim Mat As Integer = NumMat(ie)
         Dim Area As Single, Cf1 As Single, Cf2 As Single, Cf3 As Single, Cf4 As Single, Cf5 As Single
         Dim Cf6 As Single, Cf7 As Single, Cf8 As Single, Cf9 As Single, Cf10 As Single, Rmass As Single, Rjt As Single
-        Dim Emod As Single = Bars3VRCom.DataMat(Mat, 1)
+        Dim Emod As Single = DataMat(Mat, 1)
         Dim Gmod As Single, Rgyr As Single, Riy As Single, Riz As Single, Rlen As Single, Rlen2 As Single, Rlen3 As Single
-        Dim Poisson As Single = Bars3VRCom.DataMat(Mat, 2)
-        Area = Bars3VRCom.DataMat(Mat, 4)
-        Riy = Bars3VRCom.DataMat(Mat, 5)
-        Riz = Bars3VRCom.DataMat(Mat, 6)
-        Rjt = Bars3VRCom.DataMat(Mat, 7)
+        Dim Poisson As Single = DataMat(Mat, 2)
+        Area = DataMat(Mat, 4)
+        Riy = DataMat(Mat, 5)
+        Riz = DataMat(Mat, 6)
+        Rjt = DataMat(Mat, 7)
         ' For example, Emod = 205000 and Poisson = 0.3 give Gmod of about 78846.
         Gmod = Emod / (2 * (1 + Poisson))
-        Dim Rou As Single = Bars3VRCom.RouMat(Mat)
+        Dim Rou As Single = RouMat(Mat)
         Rlen = CSng(RlenBar(ie))
         Rlen2 = Rlen * Rlen
         Rlen3 = Rlen * Rlen2
         Cf1 = Emod * Area / Rlen
         Dim SumK As Single, SumM As Single
 
-        Select Case Bars3VRCom.Ntype
+        Select Case Ntype
             Case 1
                 Ek(1, 1) = Cf1
                 Ek(1, 4) = -Cf1
@@ -399,10 +399,10 @@ Partial Public Class Bars3VRCal3
 
         ' Ekb = Ek * Trans is always kept. When istage is 0, Ek is replaced by the global form
         ' Trans^T * Ek * Trans; otherwise Ek stays local.
-        For I = 1 To Bars3VRCom.Nvar
-            For J = 1 To Bars3VRCom.Nvar
+        For I = 1 To Nvar
+            For J = 1 To Nvar
                 SumK = 0.0F
-                For K = 1 To Bars3VRCom.Nvar
+                For K = 1 To Nvar
                     SumK = SumK + Ek(I, K) * Trans(K, J)
                 Next K
                 Ekb(I, J) = SumK
@@ -410,10 +410,10 @@ Partial Public Class Bars3VRCal3
         Next I
 
         If istage = 0 Then
-            For I = 1 To Bars3VRCom.Nvar
-                For J = 1 To Bars3VRCom.Nvar
+            For I = 1 To Nvar
+                For J = 1 To Nvar
                     SumK = 0.0F
-                    For K = 1 To Bars3VRCom.Nvar
+                    For K = 1 To Nvar
                         SumK = SumK + Trans(K, I) * Ekb(K, J)
                     Next K
                     Ek(I, J) = SumK
@@ -427,7 +427,7 @@ Partial Public Class Bars3VRCal3
         Cf1 = Rmass / 3
         Cf2 = CSng(0.5 * Cf1)
 
-        Select Case Bars3VRCom.Ntype
+        Select Case Ntype
             Case 1
                 Em(1, 1) = Cf1
                 Em(1, 4) = Cf2
@@ -495,10 +495,10 @@ Partial Public Class Bars3VRCal3
                 Em(12, 12) = Cf9
         End Select
 
-        For I = 1 To Bars3VRCom.Nvar
-            For J = 1 To Bars3VRCom.Nvar
+        For I = 1 To Nvar
+            For J = 1 To Nvar
                 SumM = 0.0F
-                For K = 1 To Bars3VRCom.Nvar
+                For K = 1 To Nvar
                     SumM = SumM + Em(I, K) * Trans(K, J)
                 Next K
                 Emb(I, J) = SumM
@@ -506,10 +506,10 @@ Partial Public Class Bars3VRCal3
         Next I
 
         ' The mass matrix is always turned to global form, whatever istage is.
-        For I = 1 To Bars3VRCom.Nvar
-            For J = 1 To Bars3VRCom.Nvar
+        For I = 1 To Nvar
+            For J = 1 To Nvar
                 SumM = 0.0F
-                For K = 1 To Bars3VRCom.Nvar
+                For K = 1 To Nvar
                     SumM = SumM + Trans(K, I) * Emb(K, J)
                 Next K
                 Em(I, J) = SumM

@@ -14,12 +14,12 @@ Public Class Bars3VRCal3a
 
     Private Sub CoeffMatrix(ByVal ie As Integer)
         Dim i, j, k As Integer
-        Dim Nm As Integer = Bars3VRCom.NumMat(ie)
-        Dim Area As Single = Bars3VRCom.DataMat(Nm, 4)
+        Dim Nm As Integer = NumMat(ie)
+        Dim Area As Single = DataMat(Nm, 4)
         Dim Cm1, Cm2, Cm3, Cm4, Cm5, Cm6, Cm7, Cm8, Cm9, Cm10, Wm, Rp2 As Single
-        Dim Aiy As Single = Bars3VRCom.DataMat(Nm, 5)
-        Dim Aiz As Single = Bars3VRCom.DataMat(Nm, 6)
-        Dim Rou As Single = Bars3VRCom.RouMat(Nm)
+        Dim Aiy As Single = DataMat(Nm, 5)
+        Dim Aiz As Single = DataMat(Nm, 6)
+        Dim Rou As Single = RouMat(Nm)
         Dim Rlen As Single = RlenBar(ie)
         Dim Rlen2 As Single = Rlen * Rlen
         Wm = Rou * Area * Rlen
@@ -27,7 +27,7 @@ Public Class Bars3VRCal3a
         Cm1 = Wm / 3
         Cm2 = 0.5 * Cm1
         Dim Sum As Single
-        Select Case Bars3VRCom.Ntype
+        Select Case Ntype
             Case 1
                 Em(1, 1) = Cm1
                 Em(1, 4) = Cm2
@@ -95,19 +95,19 @@ Public Class Bars3VRCal3a
         End Select
         ' This is the transform Trans^T · Em · Trans, done in two passes. Emb holds the
         ' intermediate product so Em can be overwritten.
-        For i = 1 To Bars3VRCom.Nvar
-            For j = 1 To Bars3VRCom.Nvar
+        For i = 1 To Nvar
+            For j = 1 To Nvar
                 Sum = 0
-                For k = 1 To Bars3VRCom.Nvar
+                For k = 1 To Nvar
                     Sum += Em(i, k) * Trans(k, j)
                 Next
                 Emb(i, j) = Sum
             Next
         Next
-        For i = 1 To Bars3VRCom.Nvar
-            For j = 1 To Bars3VRCom.Nvar
+        For i = 1 To Nvar
+            For j = 1 To Nvar
                 Sum = 0
-                For k = 1 To Bars3VRCom.Nvar
+                For k = 1 To Nvar
                     Sum += Trans(k, i) * Emb(k, j)
                 Next
                 Em(i, j) = Sum
@@ -119,13 +119,13 @@ Public Class Bars3VRCal3a
         Dim i, j, k, Kind, Nm As Integer
         Dim Area, Cm1, Cm2, Cm3, Cm4, Cm5, Cm6, Cm7, Cm8, Cm9, Cm10 As Single
         Dim Crt1 As Single = 1.0 - Crate
-        Kind = Bars3VRCom.KindElem(ie)
-        Nm = Bars3VRCom.NumMat(ie)
-        Area = Bars3VRCom.DataMat(Nm, 4)
+        Kind = KindElem(ie)
+        Nm = NumMat(ie)
+        Area = DataMat(Nm, 4)
         Dim Wm, Rp2 As Single
-        Dim Aiy As Single = Bars3VRCom.DataMat(Nm, 5)
-        Dim Aiz As Single = Bars3VRCom.DataMat(Nm, 6)
-        Dim Rou As Single = Bars3VRCom.RouMat(Nm)
+        Dim Aiy As Single = DataMat(Nm, 5)
+        Dim Aiz As Single = DataMat(Nm, 6)
+        Dim Rou As Single = RouMat(Nm)
         Dim Rlen As Single = RlenBar(ie)
         Dim Rlen2 As Single = Rlen * Rlen
         Wm = Rou * Area * Rlen
@@ -283,19 +283,19 @@ Public Class Bars3VRCal3a
             Em(12, 12) = Crt1 * Em(12, 12) + Crate * Cm9
         End If
         Dim Sum As Single
-        For i = 1 To Bars3VRCom.Nvar
-            For j = 1 To Bars3VRCom.Nvar
+        For i = 1 To Nvar
+            For j = 1 To Nvar
                 Sum = 0
-                For k = 1 To Bars3VRCom.Nvar
+                For k = 1 To Nvar
                     Sum += Em(i, k) * Trans(k, j)
                 Next
                 Emb(i, j) = Sum
             Next
         Next
-        For i = 1 To Bars3VRCom.Nvar
-            For j = 1 To Bars3VRCom.Nvar
+        For i = 1 To Nvar
+            For j = 1 To Nvar
                 Sum = 0
-                For k = 1 To Bars3VRCom.Nvar
+                For k = 1 To Nvar
                     Sum += Trans(k, i) * Emb(k, j)
                 Next
                 Em(i, j) = Sum
@@ -307,12 +307,12 @@ Public Class Bars3VRCal3a
         Dim ie, i, n1, n2 As Integer
         Dim Sum As Double
         Dim Dv(3) As Double
-        For ie = 1 To Bars3VRCom.Nelem
-            n1 = Bars3VRCom.NNelem(ie, 1)
-            n2 = Bars3VRCom.NNelem(ie, 2)
-            Dv(1) = Bars3VRCom.Xdata(n2) - Bars3VRCom.Xdata(n1)
-            Dv(2) = Bars3VRCom.Ydata(n2) - Bars3VRCom.Ydata(n1)
-            Dv(3) = Bars3VRCom.Zdata(n2) - Bars3VRCom.Zdata(n1)
+        For ie = 1 To Nelem
+            n1 = NNelem(ie, 1)
+            n2 = NNelem(ie, 2)
+            Dv(1) = Xdata(n2) - Xdata(n1)
+            Dv(2) = Ydata(n2) - Ydata(n1)
+            Dv(3) = Zdata(n2) - Zdata(n1)
             Sum = 0
             For i = 1 To 3
                 Sum += Dv(i) * Dv(i)
@@ -324,12 +324,12 @@ Public Class Bars3VRCal3a
                 CosXBar(ie, i) = Dv(i) / RlenBar(ie)
             Next
             ' The local z axis is the cross product of local x and local y.
-            Sum = CosXBar(ie, 2) * Bars3VRCom.CosYBar(ie, 3)
-            CosZBar(ie, 1) = Sum - CosXBar(ie, 3) * Bars3VRCom.CosYBar(ie, 2)
-            Sum = CosXBar(ie, 3) * Bars3VRCom.CosYBar(ie, 1)
-            CosZBar(ie, 2) = Sum - CosXBar(ie, 1) * Bars3VRCom.CosYBar(ie, 3)
-            Sum = CosXBar(ie, 1) * Bars3VRCom.CosYBar(ie, 2)
-            CosZBar(ie, 3) = Sum - CosXBar(ie, 2) * Bars3VRCom.CosYBar(ie, 1)
+            Sum = CosXBar(ie, 2) * CosYBar(ie, 3)
+            CosZBar(ie, 1) = Sum - CosXBar(ie, 3) * CosYBar(ie, 2)
+            Sum = CosXBar(ie, 3) * CosYBar(ie, 1)
+            CosZBar(ie, 2) = Sum - CosXBar(ie, 1) * CosYBar(ie, 3)
+            Sum = CosXBar(ie, 1) * CosYBar(ie, 2)
+            CosZBar(ie, 3) = Sum - CosXBar(ie, 2) * CosYBar(ie, 1)
         Next
     End Sub
 
@@ -339,45 +339,45 @@ Public Class Bars3VRCal3a
         Dim n As Integer = 0
         Dim m, Nv As Integer
         For k = 1 To 2
-            i = Bars3VRCom.NNelem(ie, k)
-            If Bars3VRCom.Ntype < 3 Then
+            i = NNelem(ie, k)
+            If Ntype < 3 Then
                 ' For Ntype 1 and 2 each node owns Ndim consecutive global DOFs. For example, node
                 ' 3 with Ndim = 6 maps to 13..18. Two nodes times Ndim must equal Nvar, so Ndim is
                 ' 3 for Ntype 1 and 6 for Ntype 2.
-                m = Bars3VRCom.Ndim * (i - 1)
-                For j = 1 To Bars3VRCom.Ndim
+                m = Ndim * (i - 1)
+                For j = 1 To Ndim
                     n = n + 1
                     m = m + 1
-                    Bars3VRCom.NPrefer(n) = m
+                    NPrefer(n) = m
                 Next
             Else
                 ' For Ntype 3 and above, LrD gives the first global DOF of the node and NvarPD how
                 ' many it has.
-                m = Bars3VRCom.LrD(i) - 1
-                Nv = Bars3VRCom.NvarPD(i)
+                m = LrD(i) - 1
+                Nv = NvarPD(i)
                 For j = 1 To 6
                     n = n + 1
                     m = m + 1
                     ' Nodes with fewer than 6 DOFs get NPrefer = 0 for the missing ones, which
                     ' Store then skips.
                     If j > Nv Then
-                        Bars3VRCom.NPrefer(n) = 0
+                        NPrefer(n) = 0
                     Else
-                        Bars3VRCom.NPrefer(n) = m
+                        NPrefer(n) = m
                     End If
                 Next
             End If
         Next
         ' Both matrices must be cleared for every element. The coefficient routines write only
         ' their nonzero entries, and TransMatrix writes only the diagonal blocks.
-        For i = 1 To Bars3VRCom.Nvar
-            For n = 1 To Bars3VRCom.Nvar
+        For i = 1 To Nvar
+            For n = 1 To Nvar
                 Em(i, n) = 0
                 Trans(i, n) = 0
             Next
         Next
         TransMatrix(ie)
-        If Bars3VRCom.Ntype < 3 Then
+        If Ntype < 3 Then
             CoeffMatrix(ie)
         Else
             CoeffMatrix2(ie)
@@ -388,53 +388,53 @@ Public Class Bars3VRCal3a
     Private Sub InitialSet1()
         ' Ntype 1 has 3 translations per node, giving 6 element DOFs. All other types have 6 DOFs
         ' per node, giving 12.
-        If Bars3VRCom.Ntype = 1 Then
-            Bars3VRCom.Nvar = 6
+        If Ntype = 1 Then
+            Nvar = 6
         Else
-            Bars3VRCom.Nvar = 12
+            Nvar = 12
         End If
-        Bars3VRCom.Nall = Bars3VRCom.Ndim * Bars3VRCom.Npoint
-        ReDim Bars3VRCom.NPrefer(Bars3VRCom.Nvar)
-        ReDim Bars3VRCom.Kdispmb(Bars3VRCom.Nall)
-        ReDim Bars3VRCom.Nodemb(Bars3VRCom.Nall)
-        ReDim Bars3VRCom.KdispMatR(Bars3VRCom.Nall)
-        ReDim Bars3VRCom.NodeMatR(Bars3VRCom.Nall)
-        ReDim CosXBar(Bars3VRCom.Nelem, 3)
-        ReDim CosZBar(Bars3VRCom.Nelem, 3)
-        ReDim Trans(Bars3VRCom.Nvar, Bars3VRCom.Nvar)
-        ReDim Em(Bars3VRCom.Nvar, Bars3VRCom.Nvar)
-        ReDim Emb(Bars3VRCom.Nvar, Bars3VRCom.Nvar)
-        ReDim RlenBar(Bars3VRCom.Nelem)
-        ReDim RMmatb(Bars3VRCom.Nall)
-        ReDim Bars3VRCom.RMmatrix(Bars3VRCom.Nall)
+        Nall = Ndim * Npoint
+        ReDim NPrefer(Nvar)
+        ReDim Kdispmb(Nall)
+        ReDim Nodemb(Nall)
+        ReDim KdispMatR(Nall)
+        ReDim NodeMatR(Nall)
+        ReDim CosXBar(Nelem, 3)
+        ReDim CosZBar(Nelem, 3)
+        ReDim Trans(Nvar, Nvar)
+        ReDim Em(Nvar, Nvar)
+        ReDim Emb(Nvar, Nvar)
+        ReDim RlenBar(Nelem)
+        ReDim RMmatb(Nall)
+        ReDim RMmatrix(Nall)
         ' CosCalc reads CosYBar, so VCosCalc must already have run.
         CosCalc()
         Dim Kd, Nd, Np, j As Integer
-        If Bars3VRCom.Ntype < 3 Then
-            For Np = 1 To Bars3VRCom.Npoint
-                Nd = Bars3VRCom.Ndim * (Np - 1)
+        If Ntype < 3 Then
+            For Np = 1 To Npoint
+                Nd = Ndim * (Np - 1)
                 Kd = 0
-                For j = 1 To Bars3VRCom.Ndim
+                For j = 1 To Ndim
                     Nd = Nd + 1
                     Kd = Kd + 1
-                    Bars3VRCom.Nodemb(Nd) = Np
-                    Bars3VRCom.Kdispmb(Nd) = Kd
+                    Nodemb(Nd) = Np
+                    Kdispmb(Nd) = Kd
                 Next
             Next
         Else
-            ReDim Bars3VRCom.LrD(Bars3VRCom.Npoint)
-            ReDim Bars3VRCom.NvarPD(Bars3VRCom.Npoint)
-            Bars3VRCom.NvarPDSet()
+            ReDim LrD(Npoint)
+            ReDim NvarPD(Npoint)
+            NvarPDSet()
             Nd = 0
-            For Np = 1 To Bars3VRCom.Npoint
-                Dim Nv As Integer = Bars3VRCom.NvarPD(Np)
+            For Np = 1 To Npoint
+                Dim Nv As Integer = NvarPD(Np)
                 Kd = 0
-                Bars3VRCom.LrD(Np) = Nd + 1
+                LrD(Np) = Nd + 1
                 For j = 1 To Nv
                     Nd = Nd + 1
                     Kd = Kd + 1
-                    Bars3VRCom.Nodemb(Nd) = Np
-                    Bars3VRCom.Kdispmb(Nd) = Kd
+                    Nodemb(Nd) = Np
+                    Kdispmb(Nd) = Kd
                 Next
             Next
         End If
@@ -444,17 +444,17 @@ Public Class Bars3VRCal3a
     Private Sub MatrixReduct()
         ' This compacts the arrays to the DOFs whose Nodemb is nonzero, keeping their order. For
         ' example, Nall = 12 with 3 restrained DOFs gives Norder = 9.
-        Bars3VRCom.Norder = Bars3VRCom.Nall
+        Norder = Nall
         Dim i As Integer
         Dim n As Integer = 0
-        For i = 1 To Bars3VRCom.Nall
-            If Bars3VRCom.Nodemb(i) = 0 Then
-                Bars3VRCom.Norder = Bars3VRCom.Norder - 1
+        For i = 1 To Nall
+            If Nodemb(i) = 0 Then
+                Norder = Norder - 1
             Else
                 n = n + 1
-                Bars3VRCom.NodeMatR(n) = Bars3VRCom.Nodemb(i)
-                Bars3VRCom.KdispMatR(n) = Bars3VRCom.Kdispmb(i)
-                Bars3VRCom.RMmatrix(n) = RMmatb(i)
+                NodeMatR(n) = Nodemb(i)
+                KdispMatR(n) = Kdispmb(i)
+                RMmatrix(n) = RMmatb(i)
             End If
         Next
     End Sub
@@ -484,8 +484,8 @@ Public Class Bars3VRCal3a
         ' Only the diagonal Em(i, i) is added, so RMmatb holds a diagonal mass per global DOF.
         ' Off-diagonal coupling terms are dropped here.
         Dim i, k As Integer
-        For i = 1 To Bars3VRCom.Nvar
-            k = Bars3VRCom.NPrefer(i)
+        For i = 1 To Nvar
+            k = NPrefer(i)
             ' A zero NPrefer marks a local DOF that has no global position, so it is skipped.
             If k > 0 Then
                 RMmatb(k) = RMmatb(k) + Em(i, i)
@@ -532,7 +532,7 @@ Public Class Bars3VRCal3a
                     Case 1
                         Cv = CosXBar(ie, j)
                     Case 2
-                        Cv = Bars3VRCom.CosYBar(ie, j)
+                        Cv = CosYBar(ie, j)
                     Case 3
                         Cv = CosZBar(ie, j)
                 End Select
@@ -544,7 +544,7 @@ Public Class Bars3VRCal3a
                 Cv = Dc(i, j)
                 Trans(i, j) = Cv
                 Trans(i + 3, j + 3) = Cv
-                If Bars3VRCom.Ntype > 1 Then
+                If Ntype > 1 Then
                     Trans(i + 6, j + 6) = Cv
                     Trans(i + 9, j + 9) = Cv
                 End If
@@ -564,7 +564,7 @@ Public Class Bars3VRCal3a
         Crate = 0.001
         Fnm = ""
         Tims = ""
-        Bars3VRCom.TimCal(0, Tims)
+        TimCal(0, Tims)
         Label1.Text = "計算実施中！"
         Label2.Text = "しばらくお待ちください。"
         Label3.Text = ""
@@ -574,9 +574,9 @@ Public Class Bars3VRCal3a
         Pval = 0
         ' Each element advances the progress bar by 100 / Nelem, so the bar reaches 100 after the
         ' last element.
-        Pstep = Fw2 / Bars3VRCom.Nelem
-        Rtotal = Bars3VRCom.Nelem
-        Bars3VRCom.VCosCalc(Ierr)
+        Pstep = Fw2 / Nelem
+        Rtotal = Nelem
+        VCosCalc(Ierr)
         ' When VCosCalc reports a positive Ierr, nothing is computed and the form is never closed.
         If Ierr <= 0 Then
             InitialSet1()
@@ -584,7 +584,7 @@ Public Class Bars3VRCal3a
             Icnt = 0
             Application.DoEvents()
             Jcnt = 0
-            For ie = 1 To Bars3VRCom.Nelem
+            For ie = 1 To Nelem
                 ElemMatrix(ie)
                 Store()
                 Pval += Pstep
@@ -594,7 +594,7 @@ Public Class Bars3VRCal3a
                 If Icnt = 9 Then
                     Rdone = ie
                     Dim Tnow As Date = Now
-                    Elap = TimeLap(Bars3VRCom.Timst, Tnow)
+                    Elap = TimeLap(Timst, Tnow)
                     Rrem = Rtotal - Rdone
                     ReqTime(Rdone, Rrem, Elap)
                     Icnt = 0
@@ -613,25 +613,25 @@ Public Class Bars3VRCal3a
             ' A restraint is applied by zeroing Nodemb for that DOF. This must happen before
             ' MatrixReduct, which removes every zeroed entry. For example, with Ndim = 6, node 4
             ' starts at Jst = 18, so direction 2 is DOF 20.
-            If Bars3VRCom.Kboundfree = 0 Then
-                For ib = 1 To Bars3VRCom.Nbound
-                    If Bars3VRCom.Ntype < 3 Then
-                        Jst = Bars3VRCom.Ndim * (Bars3VRCom.Nrest(ib) - 1)
-                        If Bars3VRCom.Ntype = 1 Then
+            If Kboundfree = 0 Then
+                For ib = 1 To Nbound
+                    If Ntype < 3 Then
+                        Jst = Ndim * (Nrest(ib) - 1)
+                        If Ntype = 1 Then
                             Ndir = 3
                         Else
                             Ndir = 6
                         End If
                     Else
-                        kk = Bars3VRCom.Nrest(ib)
-                        Jst = Bars3VRCom.LrD(kk) - 1
-                        Ndir = Bars3VRCom.NvarPD(kk)
+                        kk = Nrest(ib)
+                        Jst = LrD(kk) - 1
+                        Ndir = NvarPD(kk)
                     End If
                     For jd = 1 To Ndir
                         ' A positive Jdirect means the direction is restrained.
-                        If Bars3VRCom.Jdirect(ib, jd) > 0 Then
+                        If Jdirect(ib, jd) > 0 Then
                             kk = Jst + jd
-                            Bars3VRCom.Nodemb(kk) = 0
+                            Nodemb(kk) = 0
                         End If
                     Next
                 Next
@@ -639,7 +639,7 @@ Public Class Bars3VRCal3a
             Application.DoEvents()
             MatrixReduct()
             gr.Clear(Color.White)
-            Bars3VRCom.TimCal(1, Tims)
+            TimCal(1, Tims)
             Msg = "END   " & Tims
             Label1.Text = "計算終了！"
             Label2.Text = "ﾏﾄﾘｯｸｽﾃﾞｰﾀを算出しました。"
@@ -649,19 +649,19 @@ Public Class Bars3VRCal3a
             If MsgBox(Msg, MsgBoxStyle.YesNo, "ファイル保存") = MsgBoxResult.Yes Then
                 ' Defaults for the vibration data are set here: one point, one load and one time
                 ' step, with their arrays sized to 1. This happens before AnalDat6 opens.
-                Bars3VRCom.KindVEqua = 0
-                Bars3VRCom.NPvib = 1
-                Bars3VRCom.NLvib = 1
-                Bars3VRCom.KAnal = 0
-                Bars3VRCom.NvibTime = 1
-                ReDim Bars3VRCom.KPvib(1)
-                ReDim Bars3VRCom.JLoadVib(1, 6)
-                ReDim Bars3VRCom.FLvibTime(1, 1)
-                Bars3VRCom.KindLvib = 0
-                Bars3VRCom.FileName(Bars3VRCom.Fstruct, Fnm)
+                KindVEqua = 0
+                NPvib = 1
+                NLvib = 1
+                KAnal = 0
+                NvibTime = 1
+                ReDim KPvib(1)
+                ReDim JLoadVib(1, 6)
+                ReDim FLvibTime(1, 1)
+                KindLvib = 0
+                FileName(Fstruct, Fnm)
                 ' The output file name is the structure file name followed by "VR.dat".
-                Bars3VRCom.Fm = Fnm & "VR.dat"
-                Bars3VRCom.InOut = 1
+                Fm = Fnm & "VR.dat"
+                InOut = 1
                 Dim Frm As New AnalDat6
                 Frm.Show()
             End If

@@ -771,12 +771,12 @@ Public Class Bars3VRDat2
         If (e.Modifiers And Keys.Control) = Keys.Control AndAlso e.KeyCode = Keys.V Then
             PasteTreat()
         End If
-        Bars3VRCom.KdataChange = 1
+        KdataChange = 1
         Kchange = 1
     End Sub
 
     Private Sub DataGrid1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseUp
-        Bars3VRCom.KdataChange = 1
+        KdataChange = 1
         Kchange = 1
     End Sub
 
@@ -788,12 +788,12 @@ Public Class Bars3VRDat2
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         PasteTreat()
         ' As with Ctrl+V, the pasted table is stored again when Next is pressed.
-        Bars3VRCom.KdataChange = 1
+        KdataChange = 1
         Kchange = 1
     End Sub
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         CancelTreat()
-        Bars3VRCom.KdataChange = 1
+        KdataChange = 1
         Kchange = 1
     End Sub
 

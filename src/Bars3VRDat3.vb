@@ -10,8 +10,8 @@ Public Class Bars3VRDat3
         If DataBuf Is Nothing Then Exit Sub
 
         'データーをReverse
-        For n = 1 To Bars3VRCom.Nmat
-            Bars3VRCom.RouMat(n) = Val(DataBuf(1, n - 1))
+        For n = 1 To Nmat
+            RouMat(n) = Val(DataBuf(1, n - 1))
         Next n
 
         Call RouDatDisp()
@@ -54,7 +54,7 @@ Public Class Bars3VRDat3
         ' was on screen before this paste.
         Call RouDatStore()
 
-        Ln1 = Bars3VRCom.Nmat - 1
+        Ln1 = Nmat - 1
         Lc1 = 1
         ' This is the undo buffer: DataBuf(1, n-1) holds the density text of material n.
         ReDim DataBuf(Lc1, Ln1)
@@ -76,7 +76,7 @@ Public Class Bars3VRDat3
                 ' each line's second field, and one that starts in column 1 takes the first field;
                 ' other fields are ignored.
                 If Lc0 + Lc2 = 1 Then
-                    Bars3VRCom.RouMat(Ln4) = Val(Ibuf(Lc2))
+                    RouMat(Ln4) = Val(Ibuf(Lc2))
                 End If
             Next Lc2
 
@@ -93,14 +93,14 @@ Public Class Bars3VRDat3
         Dim Dr As DataRow
         Dim Ln As Integer
 
-        Dt1.MinimumCapacity = Bars3VRCom.Nmat
+        Dt1.MinimumCapacity = Nmat
         Dt1.Columns.Add("材料番号", GetType(String))
         Dt1.Columns.Add("密度", GetType(String))
 
-        For Ln = 1 To Bars3VRCom.Nmat
+        For Ln = 1 To Nmat
             Dr = Dt1.NewRow()
             Dr.Item(0) = Str(Ln)
-            Dr.Item(1) = Str(Bars3VRCom.RouMat(Ln))
+            Dr.Item(1) = Str(RouMat(Ln))
             Dt1.Rows.Add(Dr)
         Next Ln
 
@@ -115,9 +115,9 @@ Public Class Bars3VRDat3
     Private Sub RouDatStore()       'ﾃﾞｰﾀｸﾘｱ保存
         Dim Ln As Integer
 
-        For Ln = 1 To Bars3VRCom.Nmat
+        For Ln = 1 To Nmat
             ' Val yields 0 for non-numeric text, so a bad entry becomes density 0.
-            Bars3VRCom.RouMat(Ln) = Val(Dtx.Rows(Ln - 1).Item(1))
+            RouMat(Ln) = Val(Dtx.Rows(Ln - 1).Item(1))
         Next Ln
 
     End Sub
@@ -125,9 +125,9 @@ Public Class Bars3VRDat3
     Private Sub Button1_Click(ByVal sender As System.Object, _
                ByVal e As System.EventArgs) Handles Button1.Click
         If CheckBox1.Checked = True Then
-            Bars3VRCom.Kboundfree = 1
+            Kboundfree = 1
         Else
-            Bars3VRCom.Kboundfree = 0
+            Kboundfree = 0
         End If
         Call RouDatStore()      '材料定数設定
 
@@ -154,13 +154,13 @@ Public Class Bars3VRDat3
                      ByVal e As System.EventArgs) Handles MyBase.Load
         ' データ入力メニュー
 
-        If Bars3VRCom.Fstruct = "" Then       '構造データが読み込まれているか
+        If Fstruct = "" Then       '構造データが読み込まれているか
             MsgBox("構造デ－タファイルが読み込まれていません。", vbOKOnly, "操作エラー")
             Me.Close()       ' MAT constant 解除
             Exit Sub
         End If
 
-        Bars3VRCom.Kboundfree = 0
+        Kboundfree = 0
         CheckBox1.Checked = False
 
         Call RouDatDisp()

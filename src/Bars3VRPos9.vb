@@ -90,9 +90,9 @@ Public Class Bars3VRPos9
                 ModelTrans(Npoint, Xmodel2, Ymodel2, Zmodel2)
                 TransMat = tm
                 CoordiChange2(Rlenmodel)
-                Call Bars3VRCom.PerspecCalc(KE1, KE2, RlenScreen, _
+                Call PerspecCalc(KE1, KE2, RlenScreen, _
                                        Xview2, Yview2, Zview2, Xscreen2, Yscreen2)
-                Call Bars3VRCom.AxisCheckS(KE1, KE2, xmin2, xmax2, ymin2, ymax2, _
+                Call AxisCheckS(KE1, KE2, xmin2, xmax2, ymin2, ymax2, _
                     Xscreen2, Yscreen2)
                 ' The first selected frame seeds the bounds and later frames only widen them, so
                 ' one fixed scale covers the whole animation.
@@ -297,7 +297,7 @@ Public Class Bars3VRPos9
         ' Rlenmax is zero only after Load, so the model size is measured once. Later resets keep
         ' the first value and only recentre.
         If (InitFlag = 0) Then
-            Call Bars3VRCom.AxisCheck(KE1, KE2, zz1, _
+            Call AxisCheck(KE1, KE2, zz1, _
                    Xdata, Ydata, Zdata)
             If (Rlenmax = 0.0#) Then
                 Rlenmax = zz1
@@ -313,9 +313,9 @@ Public Class Bars3VRPos9
                 Next i
 
                 Eyeh = Rlenmax * HFactor
-                Call Bars3VRCom.TmatrixCalD(0.0#, 0.0#, ZRotate, TransMat)
+                Call TmatrixCalD(0.0#, 0.0#, ZRotate, TransMat)
                 Call TmatAcalc(0)
-                Call Bars3VRCom.ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
+                Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
             End If
         End If
         If (KparamChange >= 1) Then
@@ -326,11 +326,11 @@ Public Class Bars3VRPos9
             End If
             ' Rlenmax=10 and DistFactor=3 give an eye distance of 30 and a screen distance of 8.
             Rlenmodel = Rlenmax * DistFactor
-            Call Bars3VRCom.CoordiChange(Rlenmodel)
+            Call CoordiChange(Rlenmodel)
             RlenScreen = 0.8 * Rlenmax
-            Call Bars3VRCom.PerspecCalc(KE1, KE2, RlenScreen, Xview, Yview, _
+            Call PerspecCalc(KE1, KE2, RlenScreen, Xview, Yview, _
                   Zview, Xscreen, Yscreen)
-            Call Bars3VRCom.AxisCheckS(KE1, KE2, _
+            Call AxisCheckS(KE1, KE2, _
                   XaxisMin, XaxisMax, YaxisMin, YaxisMax, Xscreen, Yscreen)
             ' Widens the static-model bounds by the deformed bounds of every frame, so the moving
             ' model stays inside the scale. This reads the whole result file on every parameter
@@ -348,9 +348,9 @@ Public Class Bars3VRPos9
             If (ya(2) > YaxisMax) Then
                 YaxisMax = ya(2)
             End If
-            Call Bars3VRCom.DrawScale(dxp, rd, xw, rw, XaxisMin, XaxisMax, _
+            Call DrawScale(dxp, rd, xw, rw, XaxisMin, XaxisMax, _
                                  YaxisMin, YaxisMax)
-            Call Bars3VRCom.ElemSort(KE1, KE2)
+            Call ElemSort(KE1, KE2)
         End If
 
         yel.Width = LineWidth
@@ -360,7 +360,7 @@ Public Class Bars3VRPos9
                 kd = NNelem(ke, k)
                 dxp = Xscreen(kd)
                 dyp = Yscreen(kd)
-                Call Bars3VRCom.XYCalc(dxp, dyp)
+                Call XYCalc(dxp, dyp)
                 xa(k) = dxp
                 ya(k) = dyp
             Next k
@@ -396,8 +396,8 @@ Public Class Bars3VRPos9
             Zmodel(i) = Zdata(i) - CenterPos(3) + DispRatio * Tdisp(i, 3)
         Next i
         ModelTransA(Npoint)
-        Call Bars3VRCom.CoordiChange(Rlenmodel)
-        Call Bars3VRCom.PerspecCalc(KE1, KE2, RlenScreen, Xview, Yview, _
+        Call CoordiChange(Rlenmodel)
+        Call PerspecCalc(KE1, KE2, RlenScreen, Xview, Yview, _
                  Zview, Xscreen, Yscreen)
 
         yel.Width = LineWidth
@@ -407,7 +407,7 @@ Public Class Bars3VRPos9
                 kd = NNelem(ke, k)
                 xp = Xscreen(kd)
                 yp = Yscreen(kd)
-                Call Bars3VRCom.XYCalc(xp, yp)
+                Call XYCalc(xp, yp)
                 xa(k) = xp
                 ya(k) = yp
             Next k
@@ -759,7 +759,7 @@ Public Class Bars3VRPos9
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         '保存ファイル設定
         Dim fxb As String = ""
-        Call Bars3VRCom.FileName(Fm, fxb)
+        Call FileName(Fm, fxb)
         Fx = fxb + ".jpg"
         ' Reset before the dialog; only the FileOk handler sets it, so a cancelled dialog leaves
         ' it 0.
@@ -795,7 +795,7 @@ Public Class Bars3VRPos9
             MsgBox("保存ファイルが設定されていません！", MsgBoxStyle.OkOnly, "保存ファイルエラー")
             Exit Sub
         End If
-        Call Bars3VRCom.FileName(Fx, fxm)
+        Call FileName(Fx, fxm)
         Fx = fxm + ".jpg"
         kn = 0
         If (KAnal = 0) Then
@@ -857,7 +857,7 @@ Public Class Bars3VRPos9
         Else
             Kscreen = 0
         End If
-        Call Bars3VRCom.OptFileOut()
+        Call OptFileOut()
         If (Kscreen = 0) Then
             Me.DesktopBounds = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea
             ' The picture box takes the client area less 200 px for the left controls and 152 px
@@ -1003,15 +1003,15 @@ Public Class Bars3VRPos9
                          yw1) Or (Ymouse(1) > yw2 And Ymouse(2) > _
                                   yw2)) Then
                         zk = 3 * kn / 50
-                        Call Bars3VRCom.TmatrixCalD(0.0#, 0.0#, zk, TransMat)
-                        Call Bars3VRCom.ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
+                        Call TmatrixCalD(0.0#, 0.0#, zk, TransMat)
+                        Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
                     Else
                         If ((Xmouse(1) < yc1 And Xmouse(2) < _
                            yc1) Or (Xmouse(1) > yc2 And Xmouse(2) > _
                                     yc2)) Then
                             zk = 3 * kc / 50
-                            Call Bars3VRCom.TmatrixCalD(zk, 0.0#, 0.0#, TransMat)
-                            Call Bars3VRCom.ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
+                            Call TmatrixCalD(zk, 0.0#, 0.0#, TransMat)
+                            Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
                         Else
                             ' The sums are twice the drag midpoint, so comparing them with the box
                             ' size asks which half the midpoint falls in. Upper left gives 2,
@@ -1031,7 +1031,7 @@ Public Class Bars3VRPos9
                                     ka(1) = 4
                                 End If
                             End If
-                            Call Bars3VRCom.RotateCalc(ka(1), dc)
+                            Call RotateCalc(ka(1), dc)
                             ' RotateCalc can return zero or less to cancel; the method then
                             ' returns without redrawing.
                             If (ka(1) <= 0) Then g1.Dispose() : Exit Sub
@@ -1040,12 +1040,12 @@ Public Class Bars3VRPos9
 
                             ' The model is tilted to the line of sight, rotated by dc, and tilted
                             ' back, so this rotation turns about the viewing direction.
-                            Call Bars3VRCom.TmatrixCalE(90.0 - EyeAngle, 0.0#, 0.0#, TransMat)
-                            Call Bars3VRCom.TmatrixCalD(0.0#, 0.0#, dc, TransMat3)
-                            Call Bars3VRCom.TmatMulti(TransMat, TransMat3)
-                            Call Bars3VRCom.TmatrixCalE(EyeAngle - 90.0, 0.0#, 0.0#, TransMat)
-                            Call Bars3VRCom.TmatMulti(TransMat3, TransMat)
-                            Call Bars3VRCom.ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
+                            Call TmatrixCalE(90.0 - EyeAngle, 0.0#, 0.0#, TransMat)
+                            Call TmatrixCalD(0.0#, 0.0#, dc, TransMat3)
+                            Call TmatMulti(TransMat, TransMat3)
+                            Call TmatrixCalE(EyeAngle - 90.0, 0.0#, 0.0#, TransMat)
+                            Call TmatMulti(TransMat3, TransMat)
+                            Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
                         End If
                     End If
                     Call TmatAcalc(1)
@@ -1058,7 +1058,7 @@ Public Class Bars3VRPos9
             Else
                 drawk = 0
                 KindRot = 0
-                Call Bars3VRCom.DrawFocusRect(g1)
+                Call DrawFocusRect(g1)
                 xp1 = Xmouse(1)
                 yp1 = Ymouse(1)
                 xp2 = Xmouse(2)
@@ -1071,7 +1071,7 @@ Public Class Bars3VRPos9
                         Ymouse(1) = yp1
                         Xmouse(2) = xp2
                         Ymouse(2) = yp2
-                        Call Bars3VRCom.MouseCalc()
+                        Call MouseCalc()
                         ' Saves the old element range and draw flags so they can be restored when
                         ' the selected rectangle holds no element.
                         keOld1 = KE1
@@ -1080,7 +1080,7 @@ Public Class Bars3VRPos9
                         For kd = keOld1 To keOld2
                             drawins(kd) = KdrawElem(kd)
                         Next kd
-                        Call Bars3VRCom.ElemSearch(KE1, KE2, Xscreen, Yscreen)
+                        Call ElemSearch(KE1, KE2, Xscreen, Yscreen)
                         ' ElemSearch reports an empty selection with KE1 below 1.
                         If (KE1 < 1) Then
                             MsgBox("拡大する要素がありません！", MsgBoxStyle.OkOnly, "操作エラー")
