@@ -641,9 +641,8 @@ lp1:
         If KdataChange > 0 Then
             smx = Fm & "ファイルが変更されていますが、保存なしでよいですか？"
             ix = MsgBox(smx, MsgBoxStyle.YesNo, "データ変更の警告")
-            ' MsgBox returns 6 for Yes, which discards the change flag. ix stays 0 when nothing
-            ' was changed.
-            If ix = 6 Then KdataChange = 0
+            ' A Yes discards the change flag. ix stays 0 when nothing was changed.
+            If ix = MsgBoxResult.Yes Then KdataChange = 0
         End If
     End Sub
     '--------------------------------------------------------------------------------

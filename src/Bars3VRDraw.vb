@@ -1335,7 +1335,7 @@ Public Class Bars3VRDraw
                         ' x回転量、z回転量
                         If krot > 0 Then
                             ' 視線の仰角の変化量
-                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / 3.141593!
+                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180.0 / Pai
                             TmatrixCalE(90.0 - EyeAngle, 0.0, 0.0, TransMat)
                             TmatrixCalD(0.0, 0.0, rote, cmatx)
                             TmatMulti(TransMat, cmatx)

@@ -260,9 +260,9 @@ Partial Public Class Bars3VRMenu
         '２つ以上のデータがすでにある場合は新規データの保存を
         'どうするかたずね、変更可能にする。
         Dim ireturn As Integer
-        ' A return of 7 cancels the read; any other value goes on to the read form.
+        ' A No cancels the read; any other value goes on to the read form.
         Call DataStoreCheck(ireturn)
-        If ireturn <> 7 Then
+        If ireturn <> MsgBoxResult.No Then
             ' 0 opens the shared data form in read mode.
             InOut = 0
             Dim InDat As New AnalDat6
@@ -295,9 +295,9 @@ Partial Public Class Bars3VRMenu
 
         '============================================= 02/02/05
         Dim ireturn As Integer
-        ' Every calculation and post-processing item makes this same check first and stops on 7.
+        ' Every calculation and post-processing item makes this same check first and stops on No.
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 0 marks a single run; the batch item sets 1 before opening its own form.
         KindBatch = 0
         Dim Cal1 As New Bars3VRCalc
@@ -310,7 +310,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' All seven post-processing items open Bars3VRPost. KindPost alone picks the view,
         ' numbered 1 to 7 in menu order.
         KindPost = 1
@@ -324,7 +324,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 2 selects the stress diagram.
         KindPost = 2
         Dim StDraw As New Bars3VRPost
@@ -337,7 +337,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 3 selects graph data creation.
         KindPost = 3
         Dim KGraph As New Bars3VRPost
@@ -350,7 +350,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 4 selects animation.
         KindPost = 4
         Dim Animate As New Bars3VRPost
@@ -363,7 +363,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 5 selects the frequency analysis of general response displacement.
         KindPost = 5
         Dim Excite As New Bars3VRPost
@@ -376,7 +376,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 6 selects the rounding of analysis results.
         KindPost = 6
         Dim PostM As New Bars3VRPost
@@ -389,7 +389,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/02/05
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 7 selects the main values display.
         KindPost = 7
         Dim PostM As New Bars3VRPost
@@ -404,7 +404,7 @@ Partial Public Class Bars3VRMenu
         ' End stops the program at once, and form closing events do not run, so this check is the
         ' last point where the exit can be refused.
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         End
     End Sub
 
@@ -530,7 +530,7 @@ Partial Public Class Bars3VRMenu
         '============================================= 02/12/11
         Dim ireturn As Integer
         Call DataStoreCheck(ireturn)
-        If ireturn = 7 Then Exit Sub
+        If ireturn = MsgBoxResult.No Then Exit Sub
         ' 1 marks a batch run, which uses Bars3VRCalB in place of Bars3VRCalc.
         KindBatch = 1
         Dim CalB As New Bars3VRCalB

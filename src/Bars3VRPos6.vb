@@ -775,7 +775,7 @@ Public Class Bars3VRPos6
                         If (Krot > 0) Then
                             ' EyeAngle is the eye's elevation in degrees. With Eyeh 20 and
                             ' Rlenmodel 30 it is 33.7.
-                            EyeAngle = CSng(Math.Atan(Eyeh / Rlenmodel) * 180.0# / 3.141593!)
+                            EyeAngle = CSng(Math.Atan(Eyeh / Rlenmodel) * 180.0# / Pai)
                             ' Tilts by 90-EyeAngle, rotates about Z, then tilts back. The model
                             ' turns about the viewing direction, not the model Z axis. The order
                             ' of the TmatMulti products decides the result.

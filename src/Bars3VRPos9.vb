@@ -1036,7 +1036,7 @@ Public Class Bars3VRPos9
                             ' returns without redrawing.
                             If (ka(1) <= 0) Then g1.Dispose() : Exit Sub
                             '視点の仰角度計算
-                            EyeAngle = Atan(Eyeh / Rlenmodel) * 180.0 / 3.141593F
+                            EyeAngle = Atan(Eyeh / Rlenmodel) * 180.0 / Pai
 
                             ' The model is tilted to the line of sight, rotated by dc, and tilted
                             ' back, so this rotation turns about the viewing direction.
