@@ -511,7 +511,7 @@ Public Class Bars3VRPos3
         Wx = CInt(DrawRatio * PicImage.Width)
         Hy = CInt(DrawRatio * PicImage.Height)
         cgr.Clear(Color.White)
-        cgr.DrawImage(PicImage, Xmove, Ymove, CSng(Wx), CSng(Hy))
+        cgr.DrawImage(PicImage, Xmove, Ymove, Wx, Hy)
         cgr.Dispose()
         Application.DoEvents()
     End Sub
@@ -775,7 +775,7 @@ Public Class Bars3VRPos3
                         Wx = CInt(DrawRatio * PicImage.Width)
                         Hy = CInt(DrawRatio * PicImage.Height)
                         cgr.Clear(Color.White)
-                        cgr.DrawImage(PicImage, Xd, Yd, CSng(Wx), CSng(Hy))
+                        cgr.DrawImage(PicImage, Xd, Yd, Wx, Hy)
                         cgr.Dispose()
                     End If
                 End If
@@ -947,7 +947,7 @@ Public Class Bars3VRPos3
             Wx = CInt(DrawRatio * PicImage.Width)
             Hy = CInt(DrawRatio * PicImage.Height)
             cgr.Clear(Color.White)
-            cgr.DrawImage(PicImage, Xmove, Ymove, CSng(Wx), CSng(Hy))
+            cgr.DrawImage(PicImage, Xmove, Ymove, Wx, Hy)
             '
             cgr.Dispose()
         End If

@@ -100,8 +100,8 @@ Public Class Bars3VRPos6
         ' font is size × 1.2 rounded, so 8 gives 10.
         If (KnumSize < 1) Then KnumSize = 8
         KnumSb = CInt(KnumSize * 1.2 + 0.5)
-        Dim font1 As New Font("ＭＳ ゴシック", CSng(KnumSize))
-        Dim font2 As New Font("ＭＳ ゴシック", CSng(KnumSb), FontStyle.Bold)
+        Dim font1 As New Font("ＭＳ ゴシック", KnumSize)
+        Dim font2 As New Font("ＭＳ ゴシック", KnumSb, FontStyle.Bold)
         Dim Pn1 As New Pen(Color.Blue)
         Pn1.Width = LineWidth
         For k = 1 To NEdraw
@@ -169,9 +169,9 @@ Public Class Bars3VRPos6
     ''' </summary>
     Private Sub DrawAreaSet()
         Xlower = 40
-        Xupper = CInt(PictureBox1.Width) - 40
+        Xupper = PictureBox1.Width - 40
         Ylower = 40
-        Yupper = CInt(PictureBox1.Height) - 40
+        Yupper = PictureBox1.Height - 40
     End Sub
     Private Sub DrawExecute(ByRef gr As Graphics)
         Dim deltamax, rlenb, xmin2, xmax2, ymin2, ymax2 As Single

@@ -465,7 +465,7 @@ Public Class Bars3VRPos9
 
     Private Sub InitDrawExe()
         '初期図形描画
-        PictureBox1.Image = CType(PicImage, Image)
+        PictureBox1.Image = PicImage
         Dim gr1 As Graphics = Graphics.FromImage(PictureBox1.Image)
         gr1.Clear(Color.White)
         Call DrawExecute(gr1)
@@ -694,7 +694,7 @@ Public Class Bars3VRPos9
                     Loop While TimeLap(starttime, Now) <= TimeWait
                 End If
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
-                PictureBox1.Image = CType(PicImage, Image)
+                PictureBox1.Image = PicImage
                 Dim gr1 As Graphics = Graphics.FromImage(PictureBox1.Image)
                 gr1.Clear(Color.White)
                 Call DrawExecute2(gr1, deltamax)
@@ -1215,7 +1215,7 @@ Public Class Bars3VRPos9
             KparamChange = 1
             KindRot = 1
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
-            PictureBox1.Image = CType(PicImage, Image)
+            PictureBox1.Image = PicImage
             gr1 = Graphics.FromImage(PictureBox1.Image)
             Call DrawAreaSet()
             gr1.Clear(Color.White)
