@@ -63,9 +63,9 @@ Public Class Bars3VRPos3
         Next
         frs.Close()
     End Sub
-    Private Sub DispDraw(ByVal gr As Graphics, ByRef smax As Single, ByRef smin As single, ByVal ratiodraw As Single)
+    Private Sub DispDraw(ByVal gr As Graphics, ByRef smax As Single, ByRef smin As Single, ByVal ratiodraw As Single)
         Dim jq, k, k1, k2, km1, km2, i, j, ii, jj As Integer
-        Dim Skij, s2, s3, Xtmax, Ytmax, Dr2, Xddk, Ydd1, Ydd2, Ztd1 As single
+        Dim Skij, s2, s3, Xtmax, Ytmax, Dr2, Xddk, Ydd1, Ydd2, Ztd1 As Single
         Dim Stxt As String
         Dim Etmax(2), Ntmax(2) As Integer
         Dim pen1 As New Pen(Color.LightGreen, 3)
