@@ -624,8 +624,7 @@ Partial Public Class Bars3VRCal3
                     ' Remaining step count for the time estimate; skipped for the first steps so
                     ' the estimate uses a step that ran the full loop.
                     rstm = TimeMax / DTime - Nst
-                    Dim lvltm As Date = Now
-                    vv4 = TimeLap(vltm, lvltm)
+                    vv4 = TimeLap(vltm, Now)
                     Call ReqTime(1, rstm, vv4)
                 End If
 
@@ -749,8 +748,7 @@ Partial Public Class Bars3VRCal3
                     vv1 = vv1 - 1
                     ProgressBar1.Value = CInt(100 * (vv2 - vv1) / vv2)
 
-                    Dim lvltm As Date = Now
-                    vv4 = TimeLap(vltm, lvltm)
+                    vv4 = TimeLap(vltm, Now)
                     Call ReqTime(1, vv1, vv4)
 
                     If SetV = 1 Then

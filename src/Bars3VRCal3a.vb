@@ -506,7 +506,7 @@ Public Class Bars3VRCal3a
 
     ''' <summary>経過時間の計算</summary>
     Private Function TimeLap(ByVal date1 As Date, ByVal date2 As Date) As Single
-        Dim Lap, T1 As Single
+        Dim T1 As Single
         Dim T2 As Single
         ' Any date difference adds exactly one day, so date2 is expected to fall on the same day
         ' as date1 or the next one.
@@ -517,8 +517,7 @@ Public Class Bars3VRCal3a
         T1 = T1 + 0.001 * date1.Millisecond
         T2 = T2 + 3600 * date2.Hour + 60 * date2.Minute + date2.Second
         T2 = T2 + 0.001 * date2.Millisecond
-        Lap = T2 - T1
-        Return Lap
+        Return T2 - T1
     End Function
 
     ''' <summary>座標変換マトリックスの作成</summary>
@@ -593,8 +592,7 @@ Public Class Bars3VRCal3a
                 ' least 10, so the division in ReqTime never divides by zero.
                 If Icnt = 9 Then
                     Rdone = ie
-                    Dim Tnow As Date = Now
-                    Elap = TimeLap(Timst, Tnow)
+                    Elap = TimeLap(Timst, Now)
                     Rrem = Rtotal - Rdone
                     ReqTime(Rdone, Rrem, Elap)
                     Icnt = 0
