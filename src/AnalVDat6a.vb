@@ -42,7 +42,7 @@ Public Class AnalVDat6a
                 FileClose(FNo)
             End Try
             If KP < 0 Then
-                Call VB.MsgBox("構造データファイルを読み込めません！", MsgBoxStyle.OKOnly, "ファイルエラー")
+                Call VB.MsgBox("構造データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
                 Me.Close()
                 Exit Sub
             End If

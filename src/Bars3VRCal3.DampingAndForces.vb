@@ -46,7 +46,7 @@ Partial Public Class Bars3VRCal3
             If Ntype < 3 Then
                 j = Ndim * (jj - 1)
             Else
-                j = Lrd(jj) - 1
+                j = LrD(jj) - 1
             End If
 
             For idim = 1 To 3
@@ -73,7 +73,7 @@ Partial Public Class Bars3VRCal3
                 If Ntype < 3 Then
                     j = Ndim * (jr - 1)
                 Else
-                    j = Lrd(jr) - 1
+                    j = LrD(jr) - 1
                 End If
 
                 For idim = 1 To 3
@@ -661,7 +661,7 @@ Partial Public Class Bars3VRCal3
                 mh1 = Ndim * (Kcomp(j) - 1)
                 mh2 = Ndim
             Else
-                k = Lrd(j) - 1
+                k = LrD(j) - 1
                 mh1 = Lr(j) - 1
                 mh2 = NvarPD(j)
             End If
@@ -907,8 +907,7 @@ Partial Public Class Bars3VRCal3
                     mh1 = i + k
                     ZEP = TfD(mh1)
                     TfD(mh1) = Fdirect(j, k)
-                    ' FDirOut is the FdirOut field, since Visual Basic names ignore case.
-                    FDirOut(j, k) = ZEP - TfD(mh1)
+                    FdirOut(j, k) = ZEP - TfD(mh1)
                 End If
             Next
         Next
@@ -961,7 +960,7 @@ Partial Public Class Bars3VRCal3
                 mh1 = k + m
                 ' This overwrites TfD with the reactions at restrained directions, so after this
                 ' routine TfD no longer holds the loads there.
-                TfD(mh1) = FDirOut(j, m)
+                TfD(mh1) = FdirOut(j, m)
             Next
 
             ForceOut2(i, k, iw, Theta)
