@@ -13,7 +13,7 @@ Public Class Bars3VRPost
     ''' </summary>
     Private Sub ResDataKeyDisp()
         Dim line As String = ""
-        Dim ndata, i, btype As Integer
+        Dim ndata, i As Integer
         Dim sr1 As New StreamReader(Fy)
 
         line = sr1.ReadLine
@@ -24,8 +24,7 @@ Public Class Bars3VRPost
             line = sr1.ReadLine
         Loop Until line = "＜振動外力と変位の最大値データ＞"
         CalcRes = CalcRes & Cr & line
-        btype = Ntype
-        Select Case btype
+        Select Case Ntype
             Case 1
                 ' Line counts after each marker depend on Ntype and must match the file layout.
                 ' This block has at most 9 lines for Ntype 1 and 12 otherwise, with three load
@@ -46,8 +45,7 @@ Public Class Bars3VRPost
             line = sr1.ReadLine
         Loop Until line = "＜応力・軸力等の最大・最小値データ＞"
         CalcRes = CalcRes & Cr & line
-        btype = Ntype
-        Select Case btype
+        Select Case Ntype
             Case 1
                 ndata = 1 + 10
             Case Else
