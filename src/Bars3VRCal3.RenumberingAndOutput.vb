@@ -8,7 +8,7 @@ Partial Public Class Bars3VRCal3
 		Dim i, j, k, m As Integer
 		Dim l As Integer
 		Dim NvarX As Integer
-		Dim Rfreq, ph, COEFj, SINj As Single
+		Dim Rfreq, ph, COSj, SINj As Single
 		Dim Deg2Rad As Single
 		
 		' Rfreq is the angular frequency in rad/s; the velocity and displacement below divide by
@@ -39,7 +39,7 @@ Partial Public Class Bars3VRCal3
 				If JLoadVib(j, k) > 0 Then
 					l = l + 1
 					SINj = Math.Sin(ph + Deg2Rad * DataFreq(l, 2))
-					COEFj = Math.Cos(ph + Deg2Rad * DataFreq(l, 2))
+					COSj = Math.Cos(ph + Deg2Rad * DataFreq(l, 2))
 					FLoadVibX(j, k) = DataFreq(l, 1) * SINj
 					m = Lcomp(i + k)
 					' An Lcomp of 0 marks a constrained component that was removed from the
@@ -52,7 +52,7 @@ Partial Public Class Bars3VRCal3
 							'加速度
 							Accel2(m) = DataFreq(l, 1) * SINj
 							'速度
-							Vel2(m) = -DataFreq(l, 1) * COEFj / Rfreq
+							Vel2(m) = -DataFreq(l, 1) * COSj / Rfreq
 							'変位
 							Disp2(m) = -DataFreq(l, 1) * SINj / (Rfreq * Rfreq)
 						End If
@@ -605,16 +605,16 @@ NextI:
 		
 		Dim g, h, kk As String
 		Dim k, i, m, j, NvarX As Integer
-		Dim pp, section, theta As Single
-		Dim vvv(6) As Single
+		Dim pp, Theta, dsum As Single
+		Dim dbuf(6) As Single
 		
 		kk = "-------------------------------------------------------"
 		If KAnal = 0 Then
 			h = "時間、"
-			section = TimeNew
+			Theta = TimeNew
 		Else
 			h = "角度、"
-			section = 360.0 * istep / NdivCyc
+			Theta = 360.0 * istep / NdivCyc
 		End If
 		SwK.WriteLine(kk)
 		If KAnal = 0 Then
@@ -624,7 +624,7 @@ NextI:
 		Else
 			g = "＜周期内メッシュ番号、角度、周期内時間＞"
 			pp = DTime * istep
-			g = g & "," & Str(istep) & "," & Str(section) & "," & Str(pp)
+			g = g & "," & Str(istep) & "," & Str(Theta) & "," & Str(pp)
 			SwK.WriteLine(g)
 		End If
 		SwK.WriteLine("＜振動外力データ＞")
@@ -645,7 +645,7 @@ NextI:
 			End If
 			SwK.WriteLine(g)
 			For j = 1 To NPvib
-				g = Str(section) & ",  " & Str(KPvib(j))
+				g = Str(Theta) & ",  " & Str(KPvib(j))
 				For k = 1 To Ndim
 					pp = FLoadVibX(j, k)
 					g = g & ",  " & Str(pp)
@@ -653,7 +653,7 @@ NextI:
 					If Math.Abs(pp) > Math.Abs(FLvibMax(k)) Then
 						FLvibMax(k) = pp
 						KFLvibMax(k) = KPvib(j)
-						TFLvibMax(k) = section
+						TFLvibMax(k) = Theta
 					End If
 				Next k
 				SwK.WriteLine(g)
@@ -671,7 +671,7 @@ NextI:
 		SwK.WriteLine("＜変位データ＞")
 		SwK.WriteLine(g)
 		For j = 1 To Npoint
-			g = Str(section) & ",  " & Str(j)
+			g = Str(Theta) & ",  " & Str(j)
 			If Ntype < 3 Then
 				i = Ndim * (j - 1)
 				NvarX = Ndim
@@ -679,24 +679,24 @@ NextI:
 				i = LrD(j) - 1
 				NvarX = NvarPD(j)
 			End If
-			theta = 0
+			dsum = 0
 			For k = 1 To NvarX
 				m = i + k
 				' The static displacement plus the dynamic one. Constrained components read
 				' Disp2(0).
 				pp = TfS(m) + Disp2(Lcomp(m))
 				g = g & ",  " & Str(pp)
-				vvv(k) = pp
-				If k < 4 Then theta = theta + pp * pp
+				dbuf(k) = pp
+				If k < 4 Then dsum = dsum + pp * pp
 			Next k
 			SwK.WriteLine(g)
-			' vvv(0) is the translational magnitude. For example, 3, 4, 0 gives 5.
-			vvv(0) = Math.Sqrt(theta)
+			' dbuf(0) is the translational magnitude. For example, 3, 4, 0 gives 5.
+			dbuf(0) = Math.Sqrt(dsum)
 			For k = 0 To NvarX
-				If Math.Abs(vvv(k)) > Math.Abs(DispMax(k)) Then
-					DispMax(k) = vvv(k)
+				If Math.Abs(dbuf(k)) > Math.Abs(DispMax(k)) Then
+					DispMax(k) = dbuf(k)
 					KDispMax(k) = j
-					TDispMax(k) = section
+					TDispMax(k) = Theta
 				End If
 			Next k
 		Next j

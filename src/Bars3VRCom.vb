@@ -1731,22 +1731,22 @@ lp1:
         'スクリーン座標系への変換
         Dim i, ia, j As Integer
         Dim sh As Single
-        Dim componentd() As Integer
-        ReDim componentd(Npoint)
-        ' componentd makes shared nodes computed once. Nodes on no drawn element keep their
+        Dim kcheck() As Integer
+        ReDim kcheck(Npoint)
+        ' kcheck makes shared nodes computed once. Nodes on no drawn element keep their
         ' earlier screen values.
         For i = k1 To k2
             If KdrawElem(i) <= 0 Then Continue For
             For j = 1 To 2
                 ia = NNelem(i, j)
-                If componentd(ia) = 0 Then
+                If kcheck(ia) = 0 Then
                     ' Screen size is proportional to rlenscreen / depth, so every depth must be
                     ' positive. Example: rlenscreen 100, depth 50, x = 2 gives 4.
                     sh = rlenscreen / zvbuf(ia)
                     xsbuf(ia) = sh * xvbuf(ia)
                     ' The vertical screen position is measured from eye height Eyeh.
                     ysbuf(ia) = sh * (yvbuf(ia) - Eyeh)
-                    componentd(ia) = 1
+                    kcheck(ia) = 1
                 End If
             Next j
         Next i

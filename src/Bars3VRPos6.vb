@@ -870,21 +870,21 @@ Public Class Bars3VRPos6
         Dim strA As String
         Dim font1 As New Font("ＭＳ ゴシック", 12)
         Dim font2 As New Font("ＭＳ ゴシック", 10)
-        Dim bldr1 As Brush = New SolidBrush(Color.Black)
-        g.DrawString(Title, font1, bldr1, 20, 20)
-        g.DrawString(Lab5Buf, font2, bldr1, 20, 40)
-        g.DrawString(Lab6Buf, font2, bldr1, 20, 60)
+        Dim brush1 As Brush = New SolidBrush(Color.Black)
+        g.DrawString(Title, font1, brush1, 20, 20)
+        g.DrawString(Lab5Buf, font2, brush1, 20, 40)
+        g.DrawString(Lab6Buf, font2, brush1, 20, 60)
         strA = "    視点とモデルの距離倍率＝"
         strA = strA + Str(DistFactor)
-        g.DrawString(strA, font2, bldr1, 20, 80)
+        g.DrawString(strA, font2, brush1, 20, 80)
         strA = "    視点の高さ倍率＝"
         strA = strA + Str(HFactor)
-        g.DrawString(strA, font2, bldr1, 20, 100)
+        g.DrawString(strA, font2, brush1, 20, 100)
         strA = "変位作画の倍率" + Str(DispRatio)
-        g.DrawString(strA, font2, bldr1, 20, 120)
+        g.DrawString(strA, font2, brush1, 20, 120)
         ' The image is always printed at 600×450, whatever the box size.
         g.DrawImage(PictureBox1.Image, 20, 140, 600, 450)
-        font1.Dispose() : font2.Dispose() : bldr1.Dispose()
+        font1.Dispose() : font2.Dispose() : brush1.Dispose()
     End Sub
 
     Private Sub Bars3VRPos6_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles MyBase.KeyDown

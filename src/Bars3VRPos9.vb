@@ -286,7 +286,7 @@ Public Class Bars3VRPos9
         Dim zz1 As Single
 
         '再描画用初期設定
-        Dim yel As New Pen(Color.Black)
+        Dim pen1 As New Pen(Color.Black)
         'ペンオブジェクトの作成
         dxp = gr.DpiX
         rd = gr.DpiY
@@ -353,7 +353,7 @@ Public Class Bars3VRPos9
             Call ElemSort(KE1, KE2)
         End If
 
-        yel.Width = LineWidth
+        pen1.Width = LineWidth
         For m = 1 To NEdraw
             ke = KEorder(m)
             For k = 1 To 2
@@ -364,7 +364,7 @@ Public Class Bars3VRPos9
                 xa(k) = dxp
                 ya(k) = dyp
             Next k
-            gr.DrawLine(yel, xa(1), ya(1), xa(2), ya(2))
+            gr.DrawLine(pen1, xa(1), ya(1), xa(2), ya(2))
         Next m
         ' Clearing the flags makes the next call skip the scale and sort pass until something sets
         ' them again.
@@ -384,7 +384,7 @@ Public Class Bars3VRPos9
         ' Brushオブジェクトの作成
         Dim drb As Brush = New SolidBrush(Color.Black)
         ' Penオブジェクトの作成
-        Dim yel As New Pen(Color.Blue)
+        Dim pen1 As New Pen(Color.Blue)
 
         '再描画用初期設定
         TextInputAll()
@@ -400,7 +400,7 @@ Public Class Bars3VRPos9
         Call PerspecCalc(KE1, KE2, RlenScreen, Xview, Yview, _
                  Zview, Xscreen, Yscreen)
 
-        yel.Width = LineWidth
+        pen1.Width = LineWidth
         For m = 1 To NEdraw
             ke = KEorder(m)
             For k = 1 To 2
@@ -411,7 +411,7 @@ Public Class Bars3VRPos9
                 xa(k) = xp
                 ya(k) = yp
             Next k
-            gr.DrawLine(yel, xa(1), ya(1), xa(2), ya(2))
+            gr.DrawLine(pen1, xa(1), ya(1), xa(2), ya(2))
         Next m
         '変位の最大表示
         sb = "作画範囲の最大変位量＝" + Str(deltamax)
@@ -425,7 +425,7 @@ Public Class Bars3VRPos9
         gr.DrawString(sb, fnt, drb, 10, 10)
         fnt.Dispose()
         drb.Dispose()
-        yel.Dispose()
+        pen1.Dispose()
         System.Windows.Forms.Application.DoEvents()
 
     End Sub
