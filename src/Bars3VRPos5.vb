@@ -244,12 +244,13 @@ Public Class Bars3VRPos5
         Res = avtxt
         avtxt = sr.ReadLine
         Res += Cr + avtxt
-        For i = 1 To 3
+        Do
             avtxt = sr.ReadLine
-        Next i
+        Loop Until InStr(avtxt, "全δ") = 1 Or sr.EndOfStream
+        Res += Cr + avtxt
         ' Ntype decides how many rows are kept: 4 when it is 1, else 7. These counts must match
         ' the results file layout.
-        For i = 1 To ntn
+        For i = 2 To ntn
             avtxt = sr.ReadLine
             Res += Cr + avtxt
         Next i

@@ -34,6 +34,13 @@ Public Class PostTests
         pos5.Button1.PerformClick()
         Assert.Equal(1.0F, DispRatio)
         Opened(Of Bars3VRPos6)().Close()
+        ' 最大値データ lists the displacement rows from 全δ on, after the one load row (Ｆvx).
+        Using ans As New Answerer()
+            pos5.Button3.PerformClick()
+            Assert.Contains("全δ,", ans.Messages.Single())
+            Assert.Contains("δX,", ans.Messages.Single())
+            Assert.DoesNotContain("＜応力・軸力等の最大・最小値データ＞", ans.Messages.Single())
+        End Using
         pos5.Close()
     End Sub
 
