@@ -519,7 +519,7 @@ Public Class Bars3VRPost
                     icol = CInt(strary(2))
                     line = line & Space(32 - Len(line)) & Str(icol) & ",  "
                     icol = CInt(strary(3))
-                    line = line & Space(44 - Len(line)) & Str(icol)
+                    line = line & Space(44 - Len(line)) & Str(icol) & ",  "
                     itemp = CSng(strary(4))
                     line = line & Space(56 - Len(line)) & Str(itemp)
                     sw2.WriteLine(line)
@@ -541,7 +541,7 @@ Public Class Bars3VRPost
                     icol = CInt(strary(2))
                     line = line & Space(32 - Len(line)) & Str(icol) & ",  "
                     icol = CInt(strary(3))
-                    line = line & Space(44 - Len(line)) & Str(icol)
+                    line = line & Space(44 - Len(line)) & Str(icol) & ",  "
                     itemp = CSng(strary(4))
                     line = line & Space(56 - Len(line)) & Str(itemp)
                     sw2.WriteLine(line)

@@ -130,6 +130,10 @@ Public Class PostTests
         Assert.Equal(5, Blocks(r))
         Assert.Equal(before.Length, after.Length)
         Assert.Equal(before.Last(Function(l) l.StartsWith("全δ")).Split(","c)(0), after.Last(Function(l) l.StartsWith("全δ")).Split(","c)(0))
+        ' A stress row keeps the calculation's five fields; only the value (field 1) is rounded.
+        Dim source = before.Last(Function(l) l.StartsWith("軸σf max")).Split(","c)
+        Dim rounded = LineOf(r, "軸σf max").Split(","c)
+        Assert.Equal({source(0), source(2), source(3), source(4)}, {rounded(0), rounded(2), rounded(3), rounded(4)})
     End Sub
 
     <Fact>
